@@ -249,7 +249,7 @@ Partial Public Class FormMain
         Catch ex As Exception
             ' Only ex.Message is shown. Any exception from the steps above ends the export here.
             Me.Invoke(Sub()
-                          MessageBox.Show("設定HTML出力でエラーが発生しました。" + ex.Message, "文書くんツール", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                          MessageBoxEx.Show(Me, "設定HTML出力でエラーが発生しました。" + ex.Message, "文書くんツール", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
                       End Sub)
         End Try
     End Sub

@@ -185,7 +185,9 @@ Partial Public Class FormMain
                     ' C:\data\priroRoArrangement2.db gives C:\data\priroRoArrangement仕様書.html.
                     aOutputPath = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(aInputPath)), "priroRoArrangement仕様書.html")
                 End If
-                aOutputDir = System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(aOutputPath))
+                ' WriteReportMain checks the output's folder, which a bare file name lacks.
+                aOutputPath = System.IO.Path.GetFullPath(aOutputPath)
+                aOutputDir = System.IO.Path.GetDirectoryName(aOutputPath)
                 ' A root path gives no directory name, which VB compares equal to "", so no folder
                 ' is created for it.
                 If aOutputDir <> "" AndAlso Not System.IO.Directory.Exists(aOutputDir) Then
@@ -291,7 +293,7 @@ Partial Public Class FormMain
                 aSave.Load(mDataProcPropertySet, aInputPath, "ProcPropertySet")
                 aSave.Load(mDataDetailSet, aInputPath, "DetailSet")
                 writeHtml()
-            ElseIf System.IO.Path.GetFileName(aInputPath).ToLower() = "edocarrangement2.db" Then
+            ElseIf System.IO.Path.GetFileName(aInputPath).ToLower() = "priroroarrangement2.db" Then
                 If Not System.IO.File.Exists(aInputPath) Then
                     Me.Invoke(Sub()
                               End Sub)
