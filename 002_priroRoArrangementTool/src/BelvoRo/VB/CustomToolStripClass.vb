@@ -8,6 +8,11 @@ Public Class CustomToolStripClass
     Private Const MA_ACTIVATE As Integer = 1
     Private Const MA_ACTIVATEANDEAT As Integer = 2
     Private mEnableClickThrough As Boolean = True
+
+    Public Sub New()
+        MyBase.New()
+    End Sub
+
     Public Property EnableClickThrough() As Boolean
         Get
             Return mEnableClickThrough

@@ -14,8 +14,15 @@ Public Class DataSaveLoadClass
     ''' Adds what the section vSection of vFilePath holds to vData.
     ''' </summary>
     Public Sub Load(ByVal vData As DataClass, ByVal vFilePath As String, ByVal vSection As String)
+        LoadString(vData, File.ReadAllText(vFilePath, Encoding.UTF8), vSection)
+    End Sub
+
+    ''' <summary>
+    ''' Adds what the section vSection of the text vText holds to vData.
+    ''' </summary>
+    Public Sub LoadString(ByVal vData As DataClass, ByVal vText As String, ByVal vSection As String)
         Dim vInSection As Boolean = False
-        For Each vLine As String In File.ReadAllLines(vFilePath, Encoding.UTF8)
+        For Each vLine As String In vText.Split({vbCrLf, vbLf}, StringSplitOptions.None)
             If vLine.StartsWith("[") AndAlso vLine.EndsWith("]") Then
                 vInSection = (vLine = "[" & vSection & "]")
             ElseIf vInSection AndAlso vLine.StartsWith("\") Then
