@@ -686,6 +686,7 @@ Public Class AppTreeAndPanelOfIniFile
     ''' its lock released and its open transaction rolled back, which discards the edits.
     ''' </summary>
     Public Sub CheckSaveIniFile()
+        If Me.mCurrentNode Is Nothing Then Exit Sub
         If Me.IsUpdateIniFile() = False Then
             mForm.mActivateCancel = True
             mMsg.MessageOut("設定ファイルに変更内容を保存しますか？", "MsgBoxYesNo", "")

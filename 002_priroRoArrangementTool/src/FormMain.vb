@@ -482,7 +482,9 @@ Public Class FormMain
 
     Private Sub menuExit_Click(sender As Object, e As EventArgs) Handles menuExit.Click
         Try
-            Application.Exit()
+            ' Closing the main window ends Application.Run; unlike Application.Exit under Mono, it
+            ' also raises FormClosed, which saves the layout and the tree state.
+            Me.Close()
         Catch ex As Exception
             ErrorMessage(ex)
         End Try

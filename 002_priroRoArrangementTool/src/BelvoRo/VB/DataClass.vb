@@ -70,11 +70,12 @@ Public Class DataClass
     End Function
 
     ''' <summary>
-    ''' Creates the threads along vPath ("a\b\c") and returns the last.
+    ''' Creates the threads along the file path vPath ("a\b\c"; the platform's separator counts
+    ''' too) and returns the last.
     ''' </summary>
     Public Function CreateThreadOfPath(ByVal vPath As String, ByVal vKeyType As eKeyType) As DataClass
         Dim vThread As DataClass = Me
-        For Each vKey As String In vPath.Split({"\"c}, StringSplitOptions.RemoveEmptyEntries)
+        For Each vKey As String In vPath.Split({"\"c, System.IO.Path.DirectorySeparatorChar}, StringSplitOptions.RemoveEmptyEntries)
             vThread = vThread.CreateThread(vKey)
         Next
         Return vThread
