@@ -17,6 +17,53 @@ Public Module ToolFiles
         Return ModuleMain.gFormMain
     End Function
 
+    ''' <summary>
+    ''' Enters vFolders (one a line) and the backup folders in the tool settings, as FormConfig does.
+    ''' </summary>
+    Public Sub Configure(vFolders As String, Optional vBackup As String = "")
+        With ModuleMain.gConfig.CreateThread("Setting")
+            .CreateThread("txtIniFileFolder").AddData(vFolders, "Text")
+            .CreateThread("txtBackupFolder").AddData(vBackup, "Text")
+            .CreateThread("txtBackupFolderV2").AddData(vBackup, "Text")
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' A folder holding sub\priroRoArrangement.ini and sub\deeper\priroRoArrangement2.db (the example's).
+    ''' </summary>
+    Public Function NestedSettings() As String
+        Dim vTop As String = NewFolder()
+        Directory.CreateDirectory(Path.Combine(vTop, "sub", "deeper"))
+        File.Copy(Path.Combine(ExampleFolder(), "priroRoArrangement.ini"), Path.Combine(vTop, "sub", "priroRoArrangement.ini"))
+        RunSql(Path.Combine(vTop, "sub", "deeper", "priroRoArrangement2.db"), Path.Combine(ExampleFolder(), "priroRoArrangement2.sql"))
+        Return vTop
+    End Function
+
+    ''' <summary>
+    ''' The node at the path of texts below the top node vTop.
+    ''' </summary>
+    Public Function TreeNodeAt(form As FormMain, ParamArray vTexts() As String) As TreeNode
+        Dim vNodes As TreeNodeCollection = form.tvIniFileList.Nodes
+        Dim vNode As TreeNode = Nothing
+        For Each vText As String In vTexts
+            vNode = vNodes.Cast(Of TreeNode).First(Function(n) n.Text = vText)
+            vNodes = vNode.Nodes
+        Next
+        Return vNode
+    End Function
+
+    ''' <summary>
+    ''' Selects vNode and clicks the item tagged vTag of the menu the tree then has.
+    ''' </summary>
+    Public Sub ClickMenu(form As FormMain, vNode As TreeNode, vTag As String)
+        form.tvIniFileList.SelectedNode = vNode
+        form.tvIniFileList.ContextMenuStrip.Items.OfType(Of ToolStripMenuItem).First(Function(i) CStr(i.Tag) = vTag).PerformClick()
+    End Sub
+
+    Public Function LogTexts(form As FormMain) As String()
+        Return form.livLogList.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(3).Text).ToArray()
+    End Function
+
     Public Function ToolDataFolder() As String
         Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "BelvoRo", "priroRoArrangementTool")
     End Function

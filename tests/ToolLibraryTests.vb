@@ -142,4 +142,61 @@ Public Class ToolLibraryTests
             Assert.Equal({"b", "c", "second"}, vList.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
         End Using
     End Sub
+
+    Private WithEvents mSearch As New FileSystemClass
+    Private mHits As New List(Of String)
+
+    Private Sub Found(ByRef vFileName As String, vFolderName As String) Handles mSearch.eFindFile
+        mHits.Add(Path.Combine(vFolderName, vFileName) & If((mSearch.Attribute And FileAttribute.Directory) = FileAttribute.Directory, "/", ""))
+    End Sub
+
+    <Fact>
+    Public Sub SearchReportsFoldersOrMatchingFilesAtEveryDepth()
+        Dim vTop As String = NewFolder()
+        Directory.CreateDirectory(Path.Combine(vTop, "a", "b"))
+        For Each vFile As String In {"priroRoArrangement.ini", "a/other.txt", "a/b/priroRoArrangement2.db"}
+            File.WriteAllText(Path.Combine(vTop, vFile), "")
+        Next
+        mSearch.FindOption = FileSystemClass.eFindOption.Folder Or FileSystemClass.eFindOption.Attribute
+        mSearch.WithOutFile = True
+        mSearch.GetFilesWithEvents(vTop, "*")
+        Assert.Equal({Path.Combine(vTop, "a") & "/", Path.Combine(vTop, "a", "b") & "/"}, mHits.ToArray())
+
+        mHits.Clear()
+        mSearch.FindOption = FileSystemClass.eFindOption.Attribute
+        mSearch.WithOutFile = False
+        mSearch.GetFilesWithEvents(vTop, "priroRoArrangement.ini;priroRoArrangement2.db")
+        Assert.Equal({Path.Combine(vTop, "priroRoArrangement.ini"), Path.Combine(vTop, "a", "b", "priroRoArrangement2.db")}, mHits.ToArray())
+        Assert.ThrowsAny(Of IOException)(Sub() mSearch.GetFilesWithEvents(Path.Combine(vTop, "gone"), "*"))
+    End Sub
+
+    <Fact>
+    Public Sub NewFileAndFolderNamesAreMadeUnique()
+        Dim vTop As String = NewFolder()
+        Dim vZip As String = Path.Combine(vTop, "backup.zip")
+        Assert.Equal(vZip, FileSystemClass.CreateFileName(vZip))
+        File.WriteAllText(vZip, "")
+        Assert.Equal(Path.Combine(vTop, "backup (2).zip"), FileSystemClass.CreateFileName(vZip))
+        Dim vFolder As String = Path.Combine(vTop, "新しいフォルダ")
+        Directory.CreateDirectory(vFolder)
+        Directory.CreateDirectory(vFolder & " (2)")
+        Assert.Equal(vFolder & " (3)", FileSystemClass.CreateFolderName(vFolder))
+        FileSystemClass.CopyFile(vZip, vFolder & ".zip", 2)
+        FileSystemClass.DeleteFile(vZip, 2)
+        FileSystemClass.DeleteFile(vZip, 2)
+        Assert.Equal({vFolder & ".zip"}, Directory.GetFiles(vTop))
+    End Sub
+
+    <Fact>
+    Public Sub EditLockIsRefusedWhileHeldAndFreedByUnlock()
+        Dim vPath As String = Path.Combine(NewFolder(), "watching.db")
+        Using vFirst As New LockDbClass(vPath), vSecond As New LockDbClass(vPath)
+            Assert.True(vFirst.DoLock())
+            Assert.True(vFirst.Status)
+            Assert.False(vSecond.DoLock())
+            Assert.False(vSecond.Status)
+            vFirst.DoUnlock()
+            Assert.True(vSecond.DoLock())
+        End Using
+    End Sub
 End Class

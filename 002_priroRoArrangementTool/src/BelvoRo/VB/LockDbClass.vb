@@ -34,6 +34,8 @@ Public Class LockDbClass
         ' FilePath keeps the path as given. Only the connection string uses the rewritten form.
         mFilePath = aFilePath
 
+        ' Native SQLite does not map "\" the way Mono's System.IO does.
+        aFilePath = aFilePath.Replace("\"c, IO.Path.DirectorySeparatorChar)
         aFilePath = aFilePath.Replace("\\", "\\\\")
 
         mConnectionStringBuilder = New SQLiteConnectionStringBuilder With {
