@@ -60,6 +60,29 @@ Public Module ToolFiles
         form.tvIniFileList.ContextMenuStrip.Items.OfType(Of ToolStripMenuItem).First(Function(i) CStr(i.Tag) = vTag).PerformClick()
     End Sub
 
+    ''' <summary>
+    ''' Selects vNode of the settings tree and clicks the item tagged vTag of its menu.
+    ''' </summary>
+    Public Sub ClickSettingMenu(form As FormMain, vNode As TreeNode, vTag As String)
+        form.tvSettingList.SelectedNode = vNode
+        form.tvSettingList.ContextMenuStrip.Items.OfType(Of ToolStripMenuItem).First(Function(i) CStr(i.Tag) = vTag).PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' The node of the settings tree at the path of texts below 設定一覧.
+    ''' </summary>
+    Public Function SettingNodeAt(form As FormMain, ParamArray vTexts() As String) As TreeNode
+        Dim vNode As TreeNode = form.tvSettingList.Nodes(0)
+        For Each vText As String In vTexts
+            vNode = vNode.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = vText)
+        Next
+        Return vNode
+    End Function
+
+    Public Function Texts(vNodes As TreeNodeCollection) As String()
+        Return vNodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray()
+    End Function
+
     Public Function LogTexts(form As FormMain) As String()
         Return form.livLogList.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(3).Text).ToArray()
     End Function

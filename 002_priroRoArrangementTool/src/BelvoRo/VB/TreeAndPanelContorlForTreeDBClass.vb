@@ -92,11 +92,11 @@ Public Class TreeAndPanelContorlForTreeDBClass
     End Function
 
     ''' <summary>
-    ''' The path of keys (Names) of vNode, "\a\b\", keys' "\" doubled; "\" for Nothing.
+    ''' The path of keys (Names) of vNode, "\a\b", keys' "\" doubled; "" for Nothing.
     ''' </summary>
     Public Function GetFullPathOfKey(ByVal vNode As TreeNode) As String
-        If vNode Is Nothing Then Return "\"
-        Return GetFullPathOfKey(vNode.Parent) & vNode.Name.Replace("\", "\\") & "\"
+        If vNode Is Nothing Then Return ""
+        Return GetFullPathOfKey(vNode.Parent) & "\" & vNode.Name.Replace("\", "\\")
     End Function
 
     ''' <summary>
