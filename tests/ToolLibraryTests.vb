@@ -199,4 +199,26 @@ Public Class ToolLibraryTests
             Assert.True(vSecond.DoLock())
         End Using
     End Sub
+    <Fact>
+    Public Sub PastedSettingTextGoesInAtItsPlaceWithItsThreads()
+        Dim vDb As TreeDBClass = NewDb()
+        Dim vList As TreeDBClass = vDb.CreateThread("BatchList")
+        For Each vKey As String In {"Batch1", "Batch2"}
+            vList.CreateThread(vKey).AddData("Node", "ThreadType")
+        Next
+        vList.Thread("Batch1").CreateThreadOfPath("\BatchType\txt\").AddData("a=b\c" & vbCrLf & "d", "Text")
+
+        Dim vData As New DataClass
+        vList.Thread("Batch1").ThreadOfDataClass(vData.CreateThread("Batch"))
+        vData.ReStructure(1)
+        Dim vText As String = New DataSaveLoadClass().GetSaveString(vData, "priroRoArrangement2Setting")
+
+        Dim vPaste As New DataSaveLoadForTreeDBClass
+        vPaste.InsertLoadString(vList, vText, "priroRoArrangement2Setting", 2)
+        vPaste.InsertLoadString(vList, vText, "priroRoArrangement2Setting", vList.Count + 1)
+        Assert.Equal({"Batch1", "Batch", "Batch2", "Batch3"}, vList.Keys.ToArray())
+        Assert.Equal("a=b\c" & vbCrLf & "d", vList.ThreadOfNumber(2).ThreadOfPath("BatchType\txt\").DataValue("Text"))
+        Assert.Equal("Node", vList.ThreadOfNumber(4).DataValue("ThreadType"))
+        Assert.Equal(2, vList(vList.ThreadOfNumber(2).Name))
+    End Sub
 End Class

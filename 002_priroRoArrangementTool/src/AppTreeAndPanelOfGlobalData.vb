@@ -841,7 +841,7 @@ Public Class AppTreeAndPanelOfGlobalData
                     ' stored panel data is removed first, so the node is removed only after its
                     ' path is read.
                     Call .RemovePanel(mForm.mCurrentGlobalDataLocalSetting, .GetFullPathOfKey(mContextMenuOfGlobalData.TreeNode))
-                    Call mForm.tvGlobalData.Nodes.Remove(mContextMenuOfGlobalData.TreeNode)
+                    Call mContextMenuOfGlobalData.TreeNode.Remove()
                 End With
                 mMsg.MessageOut("グローバルデータ(LocalSetting)を削除しました。(" & vKeyName & ")", "正常", "")
 

@@ -217,9 +217,10 @@ Public Class AppTreeAndPanelSetting2
                 Case "DeleteBatch", "DeleteProc"
                     With mTreeCtrlOfSettingList
                         ' The key path is taken while the node is still attached. After
-                        ' Nodes.Remove the node has no Parent chain.
+                        ' Remove the node has no Parent chain. (Under Mono the tree's own Nodes
+                        ' collection removes only top-level nodes, so the node removes itself.)
                         .RemovePanel(mForm.mArrangement2Setting, .GetFullPathOfKey(mContextMenu.TreeNode))
-                        mForm.tvSettingList2.Nodes.Remove(mContextMenu.TreeNode)
+                        mContextMenu.TreeNode.Remove()
                     End With
                 Case "DeleteBatchOnlyChecked"
                     ' The checked nodes are collected first, because removing from Nodes while
@@ -235,7 +236,7 @@ Public Class AppTreeAndPanelSetting2
                     For Each node As TreeNode In aList
                         With mTreeCtrlOfSettingList
                             .RemovePanel(mForm.mArrangement2Setting, .GetFullPathOfKey(node))
-                            mForm.tvSettingList2.Nodes.Remove(node)
+                            node.Remove()
                         End With
                     Next
                 Case "CopyBatch", "CopyProc"
