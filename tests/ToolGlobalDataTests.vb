@@ -155,6 +155,12 @@ Public Class ToolGlobalDataTests
 
             TreeMenu(vForm, GlobalNode(vForm, "LocalSetting", "新規データ1"), "UpdateData")
             Assert.Equal({"会社名", "署名", "部署"}, vForm.mArrangementSettingBasicSet.Thread("グローバルデータ").Key.ToArray())
+
+            vForm.tvGlobalData.SelectedNode = GlobalNode(vForm, "LocalSetting", "新規データ1")
+            vForm.livGlobalDataList.Items(0).Selected = True
+            vForm.btnGlobalDataDelete.PerformClick()
+            TreeMenu(vForm, GlobalNode(vForm, "LocalSetting", "新規データ1"), "ChangeData")
+            Assert.Equal({"署名", "部署"}, vForm.mArrangementSettingBasicSet.Thread("グローバルデータ").Key.ToArray())
             vForm.Close()
         End Using
 
