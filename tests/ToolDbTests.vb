@@ -28,11 +28,7 @@ Public Class ToolDbTests
     End Function
 
     Private Shared Function Node(form As FormMain, ParamArray vTexts() As String) As TreeNode
-        Dim vNode As TreeNode = form.tvSettingList2.Nodes(0)
-        For Each vText As String In vTexts
-            vNode = vNode.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = vText)
-        Next
-        Return vNode
+        Return NodeAt(form.tvSettingList2.Nodes(0).Nodes, vTexts)
     End Function
 
     Private Shared Sub Click(form As FormMain, vNode As TreeNode, vTag As String)
@@ -137,9 +133,7 @@ Public Class ToolDbTests
     <Fact>
     Public Sub ADbStampedOutsideIsOfferedForReloadOnActivation()
         Using vForm As FormMain = StartTool()
-            Dim vUsersDb As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "BelvoRo", "priroRoArrangement2", "priroRoArrangement2.db")
-            Directory.CreateDirectory(Path.GetDirectoryName(vUsersDb))
-            RunSql(vUsersDb, Path.Combine(ExampleFolder(), "priroRoArrangement2.sql"))
+            Dim vUsersDb As String = UsersDb()
             Configure(NewFolder())
             vForm.Show()
             vForm.tvIniFileList.SelectedNode = TreeNodeAt(vForm, "priroRoArrangement2", "Users", "priroRoArrangement2.db")

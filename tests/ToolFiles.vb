@@ -40,16 +40,29 @@ Public Module ToolFiles
     End Function
 
     ''' <summary>
-    ''' The node at the path of texts below the top node vTop.
+    ''' The node at the path of texts vTexts below vNodes.
     ''' </summary>
-    Public Function TreeNodeAt(form As FormMain, ParamArray vTexts() As String) As TreeNode
-        Dim vNodes As TreeNodeCollection = form.tvIniFileList.Nodes
+    Public Function NodeAt(vNodes As TreeNodeCollection, ParamArray vTexts() As String) As TreeNode
         Dim vNode As TreeNode = Nothing
         For Each vText As String In vTexts
             vNode = vNodes.Cast(Of TreeNode).First(Function(n) n.Text = vText)
             vNodes = vNode.Nodes
         Next
         Return vNode
+    End Function
+
+    Public Function TreeNodeAt(form As FormMain, ParamArray vTexts() As String) As TreeNode
+        Return NodeAt(form.tvIniFileList.Nodes, vTexts)
+    End Function
+
+    ''' <summary>
+    ''' Makes the current user's priroRoArrangement2.db (the example's) and returns its path.
+    ''' </summary>
+    Public Function UsersDb() As String
+        Dim vPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "BelvoRo", "priroRoArrangement2", "priroRoArrangement2.db")
+        Directory.CreateDirectory(Path.GetDirectoryName(vPath))
+        RunSql(vPath, Path.Combine(ExampleFolder(), "priroRoArrangement2.sql"))
+        Return vPath
     End Function
 
     ''' <summary>
@@ -72,11 +85,7 @@ Public Module ToolFiles
     ''' The node of the settings tree at the path of texts below 設定一覧.
     ''' </summary>
     Public Function SettingNodeAt(form As FormMain, ParamArray vTexts() As String) As TreeNode
-        Dim vNode As TreeNode = form.tvSettingList.Nodes(0)
-        For Each vText As String In vTexts
-            vNode = vNode.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = vText)
-        Next
-        Return vNode
+        Return If(vTexts.Length = 0, form.tvSettingList.Nodes(0), NodeAt(form.tvSettingList.Nodes(0).Nodes, vTexts))
     End Function
 
     Public Function Texts(vNodes As TreeNodeCollection) As String()

@@ -36,13 +36,7 @@ Public Class ToolGlobalDataTests
     End Function
 
     Private Shared Function GlobalNode(form As FormMain, ParamArray vTexts() As String) As TreeNode
-        Dim vNodes As TreeNodeCollection = form.tvGlobalData.Nodes
-        Dim vNode As TreeNode = Nothing
-        For Each vText As String In vTexts
-            vNode = vNodes.Cast(Of TreeNode).First(Function(n) n.Text = vText)
-            vNodes = vNode.Nodes
-        Next
-        Return vNode
+        Return NodeAt(form.tvGlobalData.Nodes, vTexts)
     End Function
 
     ''' <summary>

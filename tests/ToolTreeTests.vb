@@ -137,9 +137,7 @@ Public Class ToolTreeTests
     <Fact>
     Public Sub UsersDbIsRefusedWhileAnotherHolderHasTheEditLock()
         Using vForm As FormMain = StartTool()
-            Dim vUsersDb As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "BelvoRo", "priroRoArrangement2", "priroRoArrangement2.db")
-            Directory.CreateDirectory(Path.GetDirectoryName(vUsersDb))
-            RunSql(vUsersDb, Path.Combine(ExampleFolder(), "priroRoArrangement2.sql"))
+            UsersDb()
             Configure(NewFolder())
             vForm.Show()
             Dim vAllUsersDb As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "BelvoRo", "priroRoArrangement2", "priroRoArrangement2.db")
