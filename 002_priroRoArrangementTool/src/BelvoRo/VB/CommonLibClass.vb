@@ -6,6 +6,7 @@ Public Class CommonLibClass
     Public Shared Function GetAppPath() As String
         Return AppDomain.CurrentDomain.BaseDirectory.TrimEnd(System.IO.Path.DirectorySeparatorChar, "\"c)
     End Function
+
     ''' <summary>
     ''' The first group of the first match of vPattern in vText; "" when nothing matches.
     ''' </summary>
