@@ -139,7 +139,7 @@ Public Class CtrlSaveLoadClass
 
     Private Sub SaveListView(ByVal vList As ListView, ByVal vThread As DataClass, ByVal vHeaderOnly As Boolean)
         For Each vColumn As ColumnHeader In vList.Columns
-            vThread.CreateThread("Column").CreateThread(ColumnKey(vColumn.Name, vColumn.Index)).AddData(vColumn.Width, "Width")
+            SaveWidth(vThread, ColumnKey(vColumn.Name, vColumn.Index), vColumn.Width)
         Next
         If vHeaderOnly Then Exit Sub
         Dim vItems As DataClass = vThread.CreateThread("ListViewItem")
@@ -157,12 +157,10 @@ Public Class CtrlSaveLoadClass
     End Sub
 
     Private Sub LoadListView(ByVal vList As ListView, ByVal vThread As DataClass, ByVal vHeaderOnly As Boolean)
-        If vThread.Thread("Column") IsNot Nothing Then
-            For Each vColumn As ColumnHeader In vList.Columns
-                Dim vWidth As String = vThread.ThreadOfPath("Column\" & ColumnKey(vColumn.Name, vColumn.Index))?.DataValue("Width")
-                If vWidth <> "" Then vColumn.Width = CInt(vWidth)
-            Next
-        End If
+        For Each vColumn As ColumnHeader In vList.Columns
+            Dim vWidth As String = SavedWidth(vThread, ColumnKey(vColumn.Name, vColumn.Index))
+            If vWidth <> "" Then vColumn.Width = CInt(vWidth)
+        Next
         If vHeaderOnly OrElse vThread.Thread("ListViewItem") Is Nothing Then Exit Sub
         vList.Items.Clear()
         Dim vItems As DataClass = vThread.Thread("ListViewItem")
@@ -182,7 +180,7 @@ Public Class CtrlSaveLoadClass
     Private Sub SaveDataGridView(ByVal vGrid As DataGridView, ByVal vThread As DataClass, ByVal vOption As DataGridViewOptionClass)
         If Not vOption.ListOnly Then
             For Each vColumn As DataGridViewColumn In vGrid.Columns
-                vThread.CreateThread("Column").CreateThread(ColumnKey(vColumn.Name, vColumn.Index)).AddData(vColumn.Width, "Width")
+                SaveWidth(vThread, ColumnKey(vColumn.Name, vColumn.Index), vColumn.Width)
             Next
         End If
         If vOption.HeaderOnly Then Exit Sub
@@ -197,9 +195,9 @@ Public Class CtrlSaveLoadClass
     End Sub
 
     Private Sub LoadDataGridView(ByVal vGrid As DataGridView, ByVal vThread As DataClass, ByVal vOption As DataGridViewOptionClass)
-        If Not vOption.ListOnly AndAlso vThread.Thread("Column") IsNot Nothing Then
+        If Not vOption.ListOnly Then
             For Each vColumn As DataGridViewColumn In vGrid.Columns
-                Dim vWidth As String = vThread.ThreadOfPath("Column\" & ColumnKey(vColumn.Name, vColumn.Index))?.DataValue("Width")
+                Dim vWidth As String = SavedWidth(vThread, ColumnKey(vColumn.Name, vColumn.Index))
                 If vWidth <> "" Then vColumn.Width = CInt(vWidth)
             Next
         End If
@@ -212,6 +210,18 @@ Public Class CtrlSaveLoadClass
             Next
         Next
     End Sub
+
+    Private Shared Sub SaveWidth(ByVal vThread As DataClass, ByVal vColumnKey As String, ByVal vWidth As Integer)
+        vThread.CreateThread("Column").CreateThread(vColumnKey).AddData(vWidth, "Width")
+    End Sub
+
+    ''' <summary>
+    ''' The width kept for the column vColumnKey; "" when none is.
+    ''' </summary>
+    Private Shared Function SavedWidth(ByVal vThread As DataClass, ByVal vColumnKey As String) As String
+        Dim vColumn As DataClass = vThread.Thread("Column")?.Thread(vColumnKey)
+        Return If(vColumn Is Nothing, "", vColumn.DataValue("Width"))
+    End Function
 
     ''' <summary>
     ''' A column's name, or its place when it has none.

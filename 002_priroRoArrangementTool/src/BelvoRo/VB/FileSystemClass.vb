@@ -121,23 +121,24 @@ Public Class FileSystemClass
     ''' vPath when no file or folder has it, else the first free "name (2).ext", "name (3).ext", ...
     ''' </summary>
     Public Shared Function CreateFileName(ByVal vPath As String) As String
-        Dim vNo As Integer = 2
-        Dim vName As String = vPath
-        While File.Exists(vName) OrElse Directory.Exists(vName)
-            vName = Path.Combine(Path.GetDirectoryName(vPath), Path.GetFileNameWithoutExtension(vPath) & " (" & vNo & ")" & Path.GetExtension(vPath))
-            vNo += 1
-        End While
-        Return vName
+        Return FreeName(Path.Combine(Path.GetDirectoryName(vPath), Path.GetFileNameWithoutExtension(vPath)), Path.GetExtension(vPath), vPath)
     End Function
 
     ''' <summary>
     ''' vPath when no file or folder has it, else the first free "name (2)", "name (3)", ...
     ''' </summary>
     Public Shared Function CreateFolderName(ByVal vPath As String) As String
+        Return FreeName(vPath, "", vPath)
+    End Function
+
+    ''' <summary>
+    ''' vPath when it is free, else the first free vStem &amp; " (n)" &amp; vExtension from n = 2.
+    ''' </summary>
+    Private Shared Function FreeName(ByVal vStem As String, ByVal vExtension As String, ByVal vPath As String) As String
         Dim vNo As Integer = 2
         Dim vName As String = vPath
         While File.Exists(vName) OrElse Directory.Exists(vName)
-            vName = vPath & " (" & vNo & ")"
+            vName = vStem & " (" & vNo & ")" & vExtension
             vNo += 1
         End While
         Return vName

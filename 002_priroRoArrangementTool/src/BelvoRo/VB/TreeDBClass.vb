@@ -152,11 +152,7 @@ Public Class TreeDBClass
     ''' Threads and values of this thread, in the order they were added, each "\" doubled.
     ''' </summary>
     Public Function Keys() As List(Of String)
-        Dim vKeys As New List(Of String)
-        For Each vRow As String() In Query("SELECT itemkey FROM TreeData WHERE itempath = @path ORDER BY rowid", mPath)
-            vKeys.Add(Escape(vRow(0)))
-        Next
-        Return vKeys
+        Return RawKeys().Select(Function(k) Escape(k)).ToList()
     End Function
 
     Public Function Exists(ByVal vKey As String) As Boolean
@@ -351,7 +347,10 @@ Public Class TreeDBClass
         ImportData(vTarget.CreateThreadOfPath(vToPath), ThreadOfPath(vFromPath).ThreadOfDataClass(New DataClass))
     End Sub
 
-    Private Function RawKeys() As List(Of String)
+    ''' <summary>
+    ''' The keys of this thread as they are, in their order.
+    ''' </summary>
+    Friend Function RawKeys() As List(Of String)
         Return Query("SELECT itemkey FROM TreeData WHERE itempath = @path ORDER BY rowid", mPath).Select(Function(r) r(0)).ToList()
     End Function
 

@@ -52,17 +52,13 @@ Public Class TreeViewSaveLoadClass
             vNodes = If(vNode.Parent Is Nothing, mTreeView.Nodes, vNode.Parent.Nodes)
             vIndex = vNode.Index + If(vMode = eCreateMode.InsertAfter, 1, 0)
         End If
-        For Each vNew As TreeNode In LoadNodes(vData, vNodes, vIndex)
-            vIndex = vNew.Index + 1
-        Next
+        LoadNodes(vData, vNodes, vIndex)
     End Sub
 
     ''' <summary>
-    ''' Adds the node threads of vData to vNodes (at vIndex, or at the end when it is -1) and
-    ''' returns the nodes made.
+    ''' Adds the node threads of vData to vNodes (at vIndex, or at the end when it is -1).
     ''' </summary>
-    Private Function LoadNodes(ByVal vData As DataClass, ByVal vNodes As TreeNodeCollection, ByVal vIndex As Integer) As List(Of TreeNode)
-        Dim vMade As New List(Of TreeNode)
+    Private Sub LoadNodes(ByVal vData As DataClass, ByVal vNodes As TreeNodeCollection, ByVal vIndex As Integer)
         For Each vKey As String In vData.Key
             Dim vThread As DataClass = vData.Thread(vKey)
             If vThread Is Nothing OrElse vThread.DataValue("ThreadType") <> "Node" Then Continue For
@@ -85,10 +81,8 @@ Public Class TreeViewSaveLoadClass
             vNode.StateImageKey = vThread.DataValue("StateImageKey")
             LoadNodes(vThread, vNode.Nodes, -1)
             If vThread.DataValue("IsExpanded") = "True" Then vNode.Expand()
-            vMade.Add(vNode)
         Next
-        Return vMade
-    End Function
+    End Sub
 
     ''' <summary>
     ''' Remembers which of vNodes and the nodes below them are expanded, by their path of texts.

@@ -80,7 +80,7 @@ Public Class TreeViewSaveLoadForTreeDBClass
             If vNode.Name = "" Then vNode.Name = vTarget.CreateThread("").Name
             vNames.Add(vNode.Name)
         Next
-        For Each vKey As String In vTarget.Keys.Select(Function(k) k.Replace("\\", "\"))
+        For Each vKey As String In vTarget.RawKeys()
             If Not vNames.Contains(vKey) AndAlso vTarget.DataType(vKey) = TreeDBClass.eDataType.Thread AndAlso vTarget.Thread(vKey).DataValue("ThreadType") = "Node" Then
                 vTarget.RemoveData(vKey)
             End If
@@ -107,7 +107,7 @@ Public Class TreeViewSaveLoadForTreeDBClass
     End Sub
 
     Public Sub LoadTreeViewExpanded(ByVal vSeparator As String)
-        For Each vKey As String In Store.Keys.Select(Function(k) k.Replace("\\", "\"))
+        For Each vKey As String In Store.RawKeys()
             If vKey = SELECTED_NODE OrElse Store.DataValue(vKey) <> "True" Then Continue For
             Dim vNode As TreeNode = TreeViewSaveLoadClass.GetNodeOfPath(mTreeView, vKey, vSeparator)
             If vNode IsNot Nothing Then vNode.Expand()
