@@ -77,6 +77,11 @@ Public Class ToolGlobalDataTests
             ShowGlobalDataTab(vForm)
             Assert.Equal({"priroRoArrangement2", "LocalSetting"}, Texts(vForm.tvGlobalData.Nodes))
             Assert.Equal("会社名|1行|株式会社サンプル", Rows(vForm)(0))
+            Add(vForm, "複数", "line1" & vbLf & "line2")
+            Assert.Equal("複数|複数行|line1" & vbLf & "line2", Rows(vForm).Last())
+            vForm.livGlobalDataList.SelectedItems.Clear()
+            vForm.livGlobalDataList.Items(vForm.livGlobalDataList.Items.Count - 1).Selected = True
+            Assert.True(vForm.chkGlobalDataMultiLine.Checked)
             vForm.Close()
         End Using
     End Sub
@@ -117,13 +122,24 @@ Public Class ToolGlobalDataTests
             ListMenu(vForm, 1, "PasteNextGlobalData")
             Assert.Equal({"会社名", "署名", "会社名1"}, Rows(vForm).Select(Function(r) r.Split("|"c)(0)).ToArray())
             Assert.Equal("株式会社サンプル", vForm.mArrangementSettingBasicSet.Thread("グローバルデータ").DataValue("会社名1"))
+            ListMenu(vForm, 0, "PastePreviousGlobalData")
+            Assert.Equal({"会社名2", "会社名", "署名", "会社名1"}, Rows(vForm).Select(Function(r) r.Split("|"c)(0)).ToArray())
+            Assert.True(vForm.livGlobalDataList.Items.ContainsKey("会社名1"))
+            Add(vForm, "会社名1", "pasted", vForm.btnGlobalDataUpdate)
+            Assert.Equal("会社名1|1行|pasted", Rows(vForm)(3))
 
-            vForm.livGlobalDataList.Items(0).SubItems(2).Text = "changed"
-            ListMenu(vForm, 0, "PasteOverRideGlobalData")
-            Assert.Equal("会社名|1行|株式会社サンプル", Rows(vForm)(0))
-            Assert.Equal(3, vForm.livGlobalDataList.Items.Count)
+            vForm.livGlobalDataList.Items(1).SubItems(2).Text = "changed"
+            ListMenu(vForm, 1, "PasteOverRideGlobalData")
+            Assert.Equal("会社名|1行|株式会社サンプル", Rows(vForm)(1))
+            Assert.Equal(4, vForm.livGlobalDataList.Items.Count)
+            vForm.chkSaveLock.Checked = True
+            vForm.btnSaveIniFile.PerformClick()
             vForm.Close()
         End Using
+        Dim vSaved As New DataClass
+        Call New DataSaveLoadClass().Load(vSaved, Path.Combine(mTop, "sub", "priroRoArrangement.ini"), "BasicSet")
+        Assert.Equal({"会社名2", "会社名", "署名", "会社名1"}, vSaved.Thread("グローバルデータ").Key.ToArray())
+        Assert.Equal("pasted", vSaved.Thread("グローバルデータ").DataValue("会社名1"))
     End Sub
 
     <Fact>

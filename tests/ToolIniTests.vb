@@ -130,10 +130,12 @@ Public Class ToolIniTests
         Using vForm As FormMain = OpenIni()
             Dim vFolder As TreeNode = TreeNodeAt(vForm, mTop, "sub")
             Dim vIni As TreeNode = TreeNodeAt(vForm, mTop, "sub", "priroRoArrangement.ini")
+            vForm.tvSettingList.SelectedNode = SettingNodeAt(vForm, "請求書仕分け", "Ocr1")
             vForm.tvIniFileList.SelectedNode = vFolder
             Assert.Null(MessageBoxEx.LastMessage)
 
             vForm.tvIniFileList.SelectedNode = vIni
+            Assert.Same(SettingNodeAt(vForm, "請求書仕分け", "Ocr1"), vForm.tvSettingList.SelectedNode)
             ClickSettingMenu(vForm, SettingNodeAt(vForm, "夜間バックアップ"), "MonitorOn")
             MessageBoxEx.Answers.Enqueue(DialogResult.No)
             vForm.tvIniFileList.SelectedNode = vFolder

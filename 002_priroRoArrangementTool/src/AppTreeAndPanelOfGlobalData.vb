@@ -90,9 +90,10 @@ Public Class AppTreeAndPanelOfGlobalData
             vMessage.NameOfMessage = "Name"
             .RegisterObject("GlobalData", mLivGlobalDataList.Name, vMessage)
             vMessage = .GetObject("GlobalData", mLivGlobalDataList.Name)
-            ' Only CRLF marks a value as multi-line. For example, "a" & vbCrLf & "b" gives "複数行".
+            ' A line break, CRLF or (as Mono's TextBox types it) LF alone, marks a value as
+            ' multi-line. For example, "a" & vbCrLf & "b" gives "複数行".
             ' The flag is recomputed from the value and is never taken from stored data.
-            If aValue.IndexOf(vbCrLf) <> -1 Then
+            If aValue.IndexOf(vbLf) <> -1 Then
                 vMessage.SetSubItemMessage("MultiLine", "複数行")
             Else
                 vMessage.SetSubItemMessage("MultiLine", "1行")
@@ -683,10 +684,9 @@ Public Class AppTreeAndPanelOfGlobalData
                 End With
             Else
                 vItem = New ListViewItem(vKey)
-                ' Setting SubItems(0).Name also sets the item's Name, which is the key that
-                ' Items.ContainsKey and Items(key) look up. Without it, pasted items could never
-                ' be found again by name.
-                vItem.SubItems(0).Name = vKey
+                ' The item's Name is the key that Items.ContainsKey and Items(key) look up.
+                ' Without it, pasted items could never be found again by name.
+                vItem.Name = vKey
                 vItem.SubItems.Add(vSaveTree.Thread(vString).DataValue("MultiLine")).Name = "MultiLine"
                 vItem.SubItems.Add(vSaveTree.Thread(vString).DataValue("String")).Name = "String"
                 mForm.livGlobalDataList.Items.Add(vItem)
@@ -722,7 +722,7 @@ Public Class AppTreeAndPanelOfGlobalData
             vItem = New ListViewItem(vGlobalData)
             ' The item's Name must equal its text so that later ContainsKey checks and
             ' GetUniqueNameOfGlobalDataItem see this pasted item.
-            vItem.SubItems(0).Name = vGlobalData
+            vItem.Name = vGlobalData
             vItem.SubItems.Add(vSaveTree.Thread(vString).DataValue("MultiLine")).Name = "MultiLine"
             vItem.SubItems.Add(vSaveTree.Thread(vString).DataValue("String")).Name = "String"
             mForm.livGlobalDataList.Items.Insert(vNextIndex, vItem)

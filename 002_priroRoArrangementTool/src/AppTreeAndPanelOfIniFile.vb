@@ -396,8 +396,9 @@ Public Class AppTreeAndPanelOfIniFile
             ''''フォルダツリー
             Dim vSplit As New SplitClass
             mTvIniFileList.Nodes.Clear()
-            ' One folder per CRLF-separated line; blank lines are skipped below.
-            vSplit.SplitD(gConfig.Thread("Setting").Thread("txtIniFileFolder").DataValue("Text"), vbCrLf)
+            ' One folder per line, ended by CRLF or (as Mono's TextBox types it) LF alone; blank
+            ' lines are skipped below.
+            vSplit.SplitD(gConfig.Thread("Setting").Thread("txtIniFileFolder").DataValue("Text").Replace(vbCrLf, vbLf), vbLf)
             Dim aFolderTree As New TreeViewSaveLoadClass(mTvIniFileList)
 
             mFolderTreeData = New DataClass
@@ -799,7 +800,7 @@ Public Class AppTreeAndPanelOfIniFile
 
             If CheckProcess() = False Then
             Else
-                BackupIniFile()
+                BackupIniFile(mCurrentIniFilePath)
                 SaveArrangementSetting(mCurrentIniFilePath, New Dictionary(Of String, String) From {{"BasicSet", ""}, {"ProcSet", ""}, {"ProcPropertySet", ""}, {"DetailSet", ""}})
                 mMsg.MessageOut("設定ファイルを保存しました。" & "(" & mCurrentIniFilePath & ")", "正常", "")
                 ' Same mirroring rule as the db: Users to AllUsers only if AllUsers exists,
@@ -985,7 +986,7 @@ Public Class AppTreeAndPanelOfIniFile
         If mForm.mCurrentGlobalDataLocalSetting.Exists("tvSettingList_Expanded") Then
             Dim aLink As New TreeViewSaveLoadForTreeDBClass(mForm.tvSettingList, mForm.mCurrentGlobalDataLocalSetting.Thread("tvSettingList_Expanded"))
             aLink.LoadTreeViewExpanded(vbTab)
-            aLink.LoadSelectedNode("\")
+            aLink.LoadSelectedNode(vbTab)
         End If
 
     End Sub
@@ -1457,7 +1458,7 @@ Public Class AppTreeAndPanelOfIniFile
                     If CheckProcess() = False Then
                     Else
                         If System.IO.File.Exists(mArrangementUserIniFilePath) Then
-                            BackupIniFile()
+                            BackupIniFile(mArrangementUserIniFilePath)
                             FileSystemClass.DeleteFile(mArrangementUserIniFilePath, 5)
                             FileSystemClass.CopyFile(GetPath(mTvIniFileList.SelectedNode), mArrangementUserIniFilePath, 5)
                             mMsg.MessageOut(GetPath(mTvIniFileList.SelectedNode) & "を設定ファイル[" & mArrangementUserIniFilePath & "]に上書きしました。", "正常", "")
@@ -1608,10 +1609,10 @@ Public Class AppTreeAndPanelOfIniFile
         End Try
     End Sub
     ''' <summary>
-    ''' Zips only the current ini file. A missing backup folder gives a warning, and the save
-    ''' continues without a backup.
+    ''' Zips only the ini file aIniFilePath, before it is overwritten. A missing backup folder
+    ''' gives a warning, and the save continues without a backup.
     ''' </summary>
-    Private Sub BackupIniFile()
+    Private Sub BackupIniFile(ByVal aIniFilePath As String)
         If gConfig.Exists("Setting") = False Then Exit Sub
 
         Dim aTargetFilePath As String
@@ -1621,13 +1622,13 @@ Public Class AppTreeAndPanelOfIniFile
             Exit Sub
         End If
 
-        If System.IO.File.Exists(mCurrentIniFilePath) Then
+        If System.IO.File.Exists(aIniFilePath) Then
             ' Entry names are encoded as Shift_JIS. Files that cannot be read are skipped instead
             ' of aborting the zip.
             Using vZip As New ZipFile(System.Text.Encoding.GetEncoding("shift_jis"))
                 vZip.UseZip64WhenSaving = Zip64Option.AsNecessary
                 vZip.ZipErrorAction = ZipErrorAction.Skip
-                vZip.AddFile(mCurrentIniFilePath, "")
+                vZip.AddFile(aIniFilePath, "")
                 Dim aZipFilePath As String
                 aZipFilePath = System.IO.Path.Combine(aTargetFilePath, "priroRoArrangement_" + CommonLibClass.FormatEx(Now(), "yyyyMMdd_HHmmss") + ".zip")
                 aZipFilePath = FileSystemClass.CreateFileName(aZipFilePath)
