@@ -136,8 +136,7 @@ Public Class ToolGlobalDataTests
             vForm.btnSaveIniFile.PerformClick()
             vForm.Close()
         End Using
-        Dim vSaved As New DataClass
-        Call New DataSaveLoadClass().Load(vSaved, Path.Combine(mTop, "sub", "priroRoArrangement.ini"), "BasicSet")
+        Dim vSaved As DataClass = ToolIniTests.Section(Path.Combine(mTop, "sub", "priroRoArrangement.ini"), "BasicSet")
         Assert.Equal({"会社名2", "会社名", "署名", "会社名1"}, vSaved.Thread("グローバルデータ").Key.ToArray())
         Assert.Equal("pasted", vSaved.Thread("グローバルデータ").DataValue("会社名1"))
     End Sub

@@ -26,7 +26,7 @@ Public Class ToolIniTests
         End Get
     End Property
 
-    Private Shared Function Section(vPath As String, vName As String) As DataClass
+    Public Shared Function Section(vPath As String, vName As String) As DataClass
         Dim vData As New DataClass
         Call New DataSaveLoadClass().Load(vData, vPath, vName)
         Return vData
