@@ -83,8 +83,10 @@ Public Class DocumentToolTests
         Dim vFolder As String = ExampleCopy()
         Assert.Equal(2, Cli("/nofolder"))
         Assert.Equal(2, Cli(Path.Combine(vFolder, "missing.db")))
-        ' Neither an .ini nor a priroRoArrangement2.db: nothing is written.
+        ' Neither an .ini nor a priroRoArrangement2.db: nothing is written, and a report left by
+        ' an earlier run does not count.
         File.WriteAllText(Path.Combine(vFolder, "notes.txt"), "x")
+        File.WriteAllText(Path.Combine(vFolder, "notes.html"), "earlier report")
         Assert.Equal(1, Cli(Path.Combine(vFolder, "notes.txt"), Path.Combine(vFolder, "notes.html"), "/nofolder"))
         ' An output path that is a folder cannot be written; the error is kept, not shown.
         Directory.CreateDirectory(Path.Combine(vFolder, "taken.html"))
@@ -95,6 +97,20 @@ Public Class DocumentToolTests
     <Fact>
     Public Sub DbReportHoldsSettingsStepsAndComboTexts()
         Dim vFolder As String = ExampleCopy()
+        Dim vSchedule As New TreeDBClass(Path.Combine(vFolder, "priroRoArrangement2Schedule.db"), 1000)
+        vSchedule.ThreadOfPath("\Home\HomeType\").CreateThread("chkCommonStopAfterProcessing").AddData("True", "Checked")
+        vSchedule.Disconnect()
+        ' A process search with only its module condition still searches by condition.
+        Dim vDb As New TreeDBClass(Path.Combine(vFolder, "priroRoArrangement2.db"), 1000)
+        Dim vStep As TreeDBClass = vDb.ThreadOfPath("\Home\BatchList\Batch1\").CreateThread("Proc9")
+        vStep.AddData("Node", "ThreadType")
+        vStep.AddData("プロセス検索", "Text")
+        vStep.AddData("SearchProcessType", "Tag")
+        With vStep.CreateThread("SearchProcessType")
+            .CreateThread("txtProsessModuleCondition").AddData("notepad.exe", "Text")
+            .CreateThread("txtProsessTitleCondition").AddData("", "Text")
+        End With
+        vDb.Disconnect()
         Dim vOutput As String = Path.Combine(vFolder, "a2.html")
         Assert.Equal(0, Cli(Path.Combine(vFolder, "priroRoArrangement2.db"), vOutput, "/nofolder"))
         Dim vHtml As String = File.ReadAllText(vOutput)
@@ -103,6 +119,9 @@ Public Class DocumentToolTests
                                       "C:\Tools\sorter.exe", "SORT_MODE", "仕分け後に担当者へ連絡する", "月次集計", "締め日", "株式会社サンプル", "営業部" & vbCrLf & "山田太郎"}
             Assert.Contains(vText, vHtml)
         Next
+        Assert.Contains("<th>全ユーザーにコピー</th><td>False</td>", vHtml)
+        Assert.Contains("<th>処理後に停止</th><td>True</td>", vHtml)
+        Assert.Contains("<th>対象</th><td>以下の条件で</td>", vHtml)
     End Sub
 
     <Fact>

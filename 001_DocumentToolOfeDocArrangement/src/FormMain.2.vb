@@ -133,7 +133,11 @@ Partial Public Class FormMain
                 wkTreeDb = wkTreeDbHome.Thread("HomeType")
                 Dim wkData As DataClass = wkHtmlTemplate.Data
                 wkData.AddData(wkTreeDb.Thread("chkCommonCopyAllUser").DataValue("Checked"), "chkCommonCopyAllUser")
-                wkData.AddData(wkTreeDb.Thread("chkCommonCopyAllUser").DataValue("Checked"), "chkCommonStopAfterProcessing")
+                If wkTreeDb.Exists("chkCommonStopAfterProcessing") Then
+                    wkData.AddData(wkTreeDb.Thread("chkCommonStopAfterProcessing").DataValue("Checked"), "chkCommonStopAfterProcessing")
+                Else
+                    wkData.AddData("False", "chkCommonStopAfterProcessing")
+                End If
                 wkData.AddData(wkTreeDb.Thread("chkCommonTimerStart").DataValue("Checked"), "chkCommonTimerStart")
                 wkData.AddData(wkTreeDb.Thread("chkCommonMinimized").DataValue("Checked"), "chkCommonMinimized")
                 ' Absent optional keys get a fixed default ("False" or an empty string), so the

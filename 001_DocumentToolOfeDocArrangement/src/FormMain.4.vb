@@ -230,9 +230,8 @@ Partial Public Class FormMain
                 aTemplate.AddData( aSetting.Thread("txtCommonLogFile").DataValue("Text"),               "txtCommonLogFile")
                 aTemplate.AddData( GetComboText(aSetting.Thread("cboCommonLogCharSet"), "cboCommonLogCharSet"), "cboCommonLogCharSet")
             Else
-                ' When the group is missing, every log key is filled with an empty string. The
-                ' radio keys therefore hold "" here, not "False".
-                aTemplate.AddData( "",                   "cboCommonLogMaxLine")
+                ' When the group is missing, every key of the group is filled with an empty
+                ' string. The radio keys therefore hold "" here, not "False".
                 aTemplate.AddData( "",                   "cboCommonLogAppendType")
                 aTemplate.AddData( "",                   "txtCommonLogCyclicMax")
                 aTemplate.AddData( "",                   "rdoCommonLogCyclic")

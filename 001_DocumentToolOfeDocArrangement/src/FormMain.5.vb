@@ -297,7 +297,7 @@ Partial Public Class FormMain
             aTemplate.AddData(GetComboText(.Thread("cboProsessCondition"), "cboProsessCondition"), "cboProsessCondition")
 
             '対象-条件合成
-            If .Thread("txtProsessModuleCondition").DataValue("Text") <> "" AndAlso .Thread("txtProsessTitleCondition").DataValue("Text") <> "" Then
+            If .Thread("txtProsessModuleCondition").DataValue("Text") <> "" OrElse .Thread("txtProsessTitleCondition").DataValue("Text") <> "" Then
                 aTemplate.AddData("以下の条件で", "対象")
             Else
                 aTemplate.AddData("全ての", "対象")

@@ -138,15 +138,21 @@ Partial Public Class FormMain
 
     Private Sub btnWriteReport_Click(sender As Object, e As EventArgs)
         ' The report runs on a worker thread so the window stays responsive; WriteReportMain uses
-        ' Invoke for its UI checks.
+        ' Invoke for its UI checks. The button stays off until the run ends, so a second click
+        ' cannot start another run on the same fields.
+        btnWriteReport.Enabled = False
         Task.Run(Sub()
-                     WriteReportMain()
+                     Try
+                         WriteReportMain()
+                     Finally
+                         Me.BeginInvoke(Sub() btnWriteReport.Enabled = True)
+                     End Try
                  End Sub)
     End Sub
 
     ''' <summary>
-    ''' Exit codes: 0 when the report file exists and is non-empty, 1 when writing fails, 2 for a
-    ''' usage error or a missing input file.
+    ''' Exit codes: 0 when this run wrote the report and the file is non-empty, 1 when writing
+    ''' fails, 2 for a usage error or a missing input file.
     ''' </summary>
     Public Shared Function RunCli(args As System.Collections.ObjectModel.ReadOnlyCollection(Of String)) As Integer
         Dim aForm As FormMain = Nothing
@@ -229,9 +235,10 @@ Partial Public Class FormMain
                     System.Threading.Thread.Sleep(20)
                 End While
 
-                ' Success is judged only by the output file, because WriteReportMain reports
-                ' errors through message boxes, not return values.
-                aSucceeded = System.IO.File.Exists(aOutputPath) AndAlso New System.IO.FileInfo(aOutputPath).Length > 0L
+                ' WriteReportMain reports errors through message boxes, not return values, so success
+                ' is judged by the status line, which says so only once this run wrote the report
+                ' (a report left by an earlier run does not count), and by the output file.
+                aSucceeded = aForm.lblStatus.Text = aOutputPath & "に出力しました。" AndAlso System.IO.File.Exists(aOutputPath) AndAlso New System.IO.FileInfo(aOutputPath).Length > 0L
 
                 ' A failure while disposing must not change the exit code.
                 Try
@@ -310,18 +317,23 @@ Partial Public Class FormMain
                 Else
                     mA2ScheduleSetting = New VB.TreeDBClass(System.IO.Path.Combine(aFolder, "priroRoArrangement2Schedule.db"), 10000)
                 End If
-                mA2Setting = New VB.TreeDBClass(aInputPath, 10000)
-                writeHtmlA2()
-                ' Only the schedule connection that was actually opened is disconnected.
-                If mA2ScheduleSetting IsNot Nothing Then
-                    mA2ScheduleSetting.Disconnect()
-                End If
-                mA2Setting.Disconnect()
+                Try
+                    mA2Setting = New VB.TreeDBClass(aInputPath, 10000)
+                    writeHtmlA2()
+                Finally
+                    ' Only the connections that were actually opened are disconnected, also when
+                    ' opening the settings database fails.
+                    If mA2ScheduleSetting IsNot Nothing Then
+                        mA2ScheduleSetting.Disconnect()
+                    End If
+                    If mA2Setting IsNot Nothing Then mA2Setting.Disconnect()
+                End Try
             End If
         Catch ex As Exception
             Me.Invoke(Sub()
+                          VB.MessageBoxEx.Show(Me, "設定HTML出力でエラーが発生しました。" + ex.Message, "DocumentToolOfeDocArrangement", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+                          lblStatus.Text = ""
                       End Sub)
-            lblStatus.Text = ""
         End Try
     End Sub
 
