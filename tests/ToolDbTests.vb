@@ -51,6 +51,7 @@ Public Class ToolDbTests
         vForm.Show()
         vForm.tvIniFileList.SelectedNode = TreeNodeAt(vForm, mTop, "sub", "deeper", "priroRoArrangement2.db")
         Assert.Contains("他のアプリケーションが設定を開いています。閉じてください。", LogTexts(vForm))
+        Assert.False(vForm.panelIniFile.Visible)
         vHolder.Disconnect()
 
         vForm.tvIniFileList.SelectedNode = TreeNodeAt(vForm, mTop, "sub")
@@ -86,6 +87,15 @@ Public Class ToolDbTests
             Click(vForm, Node(vForm, "処理一覧", "請求書仕分け1"), "DeleteBatch")
             Assert.False(vList.Exists(vName))
             Assert.Equal({"月次", "請求書仕分け"}, Texts(Node(vForm, "処理一覧").Nodes))
+
+            ' Several copies pasted before a node keep their copy order, all beside it.
+            Click(vForm, Node(vForm, "処理一覧", "請求書仕分け"), "PasteBatchAfter")
+            Node(vForm, "処理一覧", "請求書仕分け").Checked = True
+            Node(vForm, "処理一覧", "請求書仕分け1").Checked = True
+            Click(vForm, Node(vForm, "処理一覧"), "CopyBatchOnlyChecked")
+            Click(vForm, Node(vForm, "処理一覧", "月次"), "PasteBatchBefore")
+            Assert.Equal({"請求書仕分け3", "請求書仕分け2", "月次", "請求書仕分け", "請求書仕分け1"}, Texts(Node(vForm, "処理一覧").Nodes))
+            Assert.Equal(Node(vForm, "処理一覧").Nodes.Cast(Of TreeNode).Select(Function(n) n.Name).ToArray(), vList.Keys.Where(Function(k) vList.DataType(k) = TreeDBClass.eDataType.Thread AndAlso vList.Thread(k).DataValue("ThreadType") = "Node").ToArray())
             MessageBoxEx.Answers.Enqueue(DialogResult.No)
             vForm.Close()
         End Using
@@ -97,6 +107,7 @@ Public Class ToolDbTests
             Click(vForm, Node(vForm, "処理一覧", "請求書仕分け"), "CopyBatch")
             Click(vForm, Node(vForm, "処理一覧", "月次"), "PasteBatchAfter")
             Rename(vForm, Node(vForm, "処理一覧", "請求書仕分け1"), "Copied")
+            Assert.False(OpensADialog(Sub() Rename(vForm, Node(vForm, "連番", "伝票番号"), "請求番号")))
             vForm.chkSaveLock.Checked = True
             vForm.btnSaveIniFile.PerformClick()
             Assert.Throws(Of SQLite.SQLiteException)(Sub() Call New TreeDBClass(DbPath, 100).BeginTransaction())

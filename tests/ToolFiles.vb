@@ -101,6 +101,25 @@ Public Module ToolFiles
     End Function
 
     ''' <summary>
+    ''' Runs vAction and says whether it opened a modal dialog, such as the MsgBox of
+    ''' ModuleMain.ErrorMessage, which is closed again so that the test goes on.
+    ''' </summary>
+    Public Function OpensADialog(vAction As Action) As Boolean
+        Dim vOpened As Boolean = False
+        Using vTimer As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler vTimer.Tick, Sub()
+                                        For Each vDialog As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToArray()
+                                            vOpened = True
+                                            vDialog.Close()
+                                        Next
+                                    End Sub
+            vTimer.Start()
+            vAction()
+        End Using
+        Return vOpened
+    End Function
+
+    ''' <summary>
     ''' The form's message control, as FormMain_Load registered it.
     ''' </summary>
     Public Function Messages(form As FormMain) As priroRoArrangementTool.BelvoRo.VB.MessageControlClass

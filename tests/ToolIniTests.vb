@@ -79,10 +79,15 @@ Public Class ToolIniTests
             Assert.Equal({"Setting2", "Setting1"}, vForm.mArrangementSettingProcSet.Key.ToArray())
             Assert.Equal({"\Setting2\", "\Setting2\Command1\", "\Setting1\", "\Setting1\Ocr1\", "\Setting1\Move1\"}, vForm.mArrangementSettingProcPropertySet.Key.ToArray())
 
-            Rename(vForm, SettingNodeAt(vForm, "請求書仕分け", "Move1"), "Move9")
+            Dim vRenamed As TreeNode = SettingNodeAt(vForm, "請求書仕分け", "Move1")
+            Rename(vForm, vRenamed, "Move9")
             Assert.Equal({"Ocr1", "Move9"}, vForm.mArrangementSettingProcSet.Thread("Setting1").Key.ToArray())
             Assert.Equal("Move9", vForm.mArrangementSettingProcPropertySet.Thread("\Setting1\Move9\").DataValue("Text"))
             Assert.Equal("MOVE", vForm.mArrangementSettingDetailSet.Thread("\Setting1\Move9\").DataValue("ProcType"))
+            ' The renamed node acts on its new key at once.
+            ClickSettingMenu(vForm, vRenamed, "DeleteProc")
+            Assert.Equal({"Ocr1"}, vForm.mArrangementSettingProcSet.Thread("Setting1").Key.ToArray())
+            Assert.False(vForm.mArrangementSettingDetailSet.Exists("\Setting1\Move9\"))
             Dim vTaken As New NodeLabelEditEventArgs(SettingNodeAt(vForm, "請求書仕分け"), "夜間バックアップ")
             vForm.tvSettingList.LabelEdit = True
             vTaken.Node.BeginEdit()

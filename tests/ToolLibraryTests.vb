@@ -1,4 +1,5 @@
 Imports priroRoArrangementTool.BelvoRo.VB
+Imports priroRoArrangementTool.BelvoRo.VB.priroRoArrangementTool
 
 ''' <summary>
 ''' The rules program 002's jobs rest on, in the library classes it brought.
@@ -117,6 +118,44 @@ Public Class ToolLibraryTests
         Assert.Equal("kept", vOther.Thread("S").DataValue("Text"))
         vOther.Rollback()
         vOther.Disconnect()
+    End Sub
+
+    ''' <summary>
+    ''' Two menus joined on one instance: each item calls the delegate it was added with.
+    ''' </summary>
+    <Fact>
+    Public Sub JoinedMenusCallEachItemsOwnDelegate()
+        Using vForm As New Form
+            Dim vCalled As String = ""
+            Dim vMenu As New AppMenuClass(vForm, New TreeNode, New ImageList)
+            vMenu.AddCustomMenuOfArrangementIniInAppDataNode(Sub(s, e) vCalled = "ini")
+            vMenu.AddCustomMenuOfFolderTopNode(Sub(s, e) vCalled = "folder")
+            vMenu.ContextMenuStrip.Items(0).PerformClick()
+            Assert.Equal("ini", vCalled)
+            vMenu.ContextMenuStrip.Items(1).PerformClick()
+            Assert.Equal("folder", vCalled)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Boxes with a margin, from boxes off and images added by index: boxes on, every image
+    ''' widened to 18x16; off again gives the first list back.
+    ''' </summary>
+    <Fact>
+    Public Sub CheckBoxMarginTurnsBoxesOnAndWidensEveryImage()
+        Using vTree As New CustomTreeViewClass
+            Dim vImages As New ImageList
+            vImages.Images.Add(New Drawing.Bitmap(16, 16))
+            vImages.Images.Add(New Drawing.Bitmap(16, 16))
+            vTree.ImageList = vImages
+            vTree.CheckBoxesWithMargin = True
+            Assert.True(vTree.CheckBoxes)
+            Assert.Equal(New Drawing.Size(18, 16), vTree.ImageList.ImageSize)
+            Assert.Equal(2, vTree.ImageList.Images.Count)
+            vTree.CheckBoxesWithMargin = False
+            Assert.False(vTree.CheckBoxes)
+            Assert.Same(vImages, vTree.ImageList)
+        End Using
     End Sub
 
     <Fact>

@@ -40,6 +40,7 @@ Public Class ToolTests
             Dim vAgain As New FormConfig
             vAgain.Show()
             Assert.Equal(vFolders, vAgain.txtIniFileFolder.Text)
+            Assert.Equal(vBackup, vAgain.txtBackupFolder.Text)
             vAgain.txtIniFileFolder.Text = "discarded"
             vAgain.Close()
             Assert.Equal(vFolders, ModuleMain.gConfig.Thread("Setting").Thread("txtIniFileFolder").DataValue("Text"))

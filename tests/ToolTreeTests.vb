@@ -86,6 +86,8 @@ Public Class ToolTreeTests
             Dim vRename As MethodInfoCaller = New MethodInfoCaller(vForm.tvIniFileList, "OnAfterLabelEdit")
             vRename.Invoke(New NodeLabelEditEventArgs(TreeNodeAt(vForm, vTop, "sub", "deeper"), "renamed"))
             Assert.True(Directory.Exists(Path.Combine(vTop, "sub", "renamed")))
+            ' The node's key is the new name, which reloading the folder finds on disk.
+            Assert.Equal("renamed", TreeNodeAt(vForm, vTop, "sub", "deeper").Name)
             Dim vEmpty As New NodeLabelEditEventArgs(TreeNodeAt(vForm, vTop, "sub", "新しいフォルダ"), "")
             vRename.Invoke(vEmpty)
             Assert.True(vEmpty.CancelEdit)
@@ -97,6 +99,30 @@ Public Class ToolTreeTests
             Assert.False(TreeNodeAt(vForm, vTop, "sub", "新しいフォルダ").IsExpanded)
             ClickMenu(vForm, vSub, "CollapseAll")
             Assert.False(vSub.IsExpanded)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A click on empty space of a settings or global data tree selects nothing, so the node
+    ''' selected before and its menu stay, and no error comes.
+    ''' </summary>
+    <Fact>
+    Public Sub ARightClickOnEmptySpaceKeepsEachTreesSelection()
+        Dim vTop As String = NestedSettings()
+        Using vForm As FormMain = StartTool()
+            Configure(vTop)
+            vForm.Show()
+            For Each vOpen As String() In {({"priroRoArrangement.ini"}), ({"deeper", "priroRoArrangement2.db"})}
+                vForm.tvIniFileList.SelectedNode = TreeNodeAt(vForm, {vTop, "sub"}.Concat(vOpen).ToArray())
+                For Each vTree As TreeView In {If(vOpen.Length = 1, vForm.tvSettingList, vForm.tvSettingList2), vForm.tvGlobalData}
+                    vTree.SelectedNode = vTree.Nodes(0)
+                    Dim vMenu As ContextMenuStrip = vTree.ContextMenuStrip
+                    Dim vClick As New MouseEventArgs(MouseButtons.Right, 1, 2, vTree.ClientSize.Height - 2, 0)
+                    Assert.False(OpensADialog(Sub() Call New MethodInfoCaller(vTree, "OnMouseClick").Invoke(vClick)))
+                    Assert.Same(vTree.Nodes(0), vTree.SelectedNode)
+                    Assert.Same(vMenu, vTree.ContextMenuStrip)
+                Next
+            Next
         End Using
     End Sub
 

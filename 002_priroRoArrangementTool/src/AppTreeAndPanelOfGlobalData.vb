@@ -68,20 +68,20 @@ Public Class AppTreeAndPanelOfGlobalData
         End Set
     End Property
 
-    Private Sub AddGlobalDataItem(ByVal aName As String, ByVal aValue As String, ByVal aMode As String)
+    Private Function AddGlobalDataItem(ByVal aName As String, ByVal aValue As String, ByVal aMode As String) As Boolean
         Dim vMsg As New MessageControlClass
         Dim vMessage As ListViewMessage
 
         If aMode = "追加" Then
             If mLivGlobalDataList.Items.ContainsKey(mForm.txtGlobalDataName.Text) Then
                 mMsg.MessageOut("既に使用されている名前です。", "MsgBoxErr", "")
-                Exit Sub
+                Return False
             End If
         End If
         If aMode = "変更" Then
             If Not mLivGlobalDataList.Items.ContainsKey(mForm.txtGlobalDataName.Text) Then
                 mMsg.MessageOut("名前が見つかりません。追加してください。", "MsgBoxErr", "")
-                Exit Sub
+                Return False
             End If
         End If
         With vMsg
@@ -106,7 +106,8 @@ Public Class AppTreeAndPanelOfGlobalData
             vMessage = Nothing
             .MessageOut(aName, "GlobalData", aName)
         End With
-    End Sub
+        Return True
+    End Function
 
     Private Sub TvGlobalData_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.NodeLabelEditEventArgs) Handles mTvGlobalData.AfterLabelEdit
         Try
@@ -150,7 +151,8 @@ Public Class AppTreeAndPanelOfGlobalData
     ''' </summary>
     Private Sub BtnGlobalDataAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mBtnGlobalDataAdd.Click, mBtnGlobalDataUpdate.Click
         Try
-            AddGlobalDataItem(mForm.txtGlobalDataName.Text, mForm.txtGlobalDataString.Text, CType(sender, System.Windows.Forms.Button).Text)
+            ' A refused add or update has shown its error; nothing is reported or saved.
+            If Not AddGlobalDataItem(mForm.txtGlobalDataName.Text, mForm.txtGlobalDataString.Text, CType(sender, System.Windows.Forms.Button).Text) Then Exit Sub
 
             mMsg.MessageOut("文字列(" & mForm.txtGlobalDataName.Text & ")を" & CType(sender, System.Windows.Forms.Button).Text & "しました。", "正常", "")
             ' Only ini/db nodes are written to the active settings here.
@@ -278,7 +280,9 @@ Public Class AppTreeAndPanelOfGlobalData
     Private Sub TvGlobalData_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles mTvGlobalData.MouseClick
         Try
             ' A right-click does not select a TreeView node by itself. Selecting the node under
-            ' the cursor first makes the menu act on the clicked node.
+            ' the cursor first makes the menu act on the clicked node. A click on empty space
+            ' keeps the selection and its menu.
+            If mTvGlobalData.GetNodeAt(e.X, e.Y) Is Nothing Then Exit Sub
             mTvGlobalData.SelectedNode = mTvGlobalData.GetNodeAt(e.X, e.Y)
             If e.Button = Windows.Forms.MouseButtons.Right Then
                 Call CreateContextMenuOfGlobalDataTree(mTvGlobalData.SelectedNode)

@@ -243,7 +243,9 @@ Public Class AppTreeAndPanelOfIniFile
             End If
             aNewPath = IO.Path.Combine(CommonLibClass.GetStringWithRegEx(aOldPath, "^(.+)\\", System.Text.RegularExpressions.RegexOptions.None), e.Label)
             IO.Directory.Move(aOldPath, aNewPath)
-            e.Node.Name = e.Node.Text
+            ' The node's Text still holds the old label here; it takes the new one after this
+            ' handler.
+            e.Node.Name = e.Label
         Catch ex As Exception
             ' Any failure, such as the target name existing or access being denied, cancels the
             ' edit so the label keeps matching the directory on disk.
@@ -267,6 +269,7 @@ Public Class AppTreeAndPanelOfIniFile
             End If
             mForm.tvIniFileList.Enabled = True
         Catch ex As Exception
+            mForm.tvIniFileList.Enabled = True
             ErrorMessage(ex)
         End Try
     End Sub
@@ -951,7 +954,9 @@ Public Class AppTreeAndPanelOfIniFile
         If aNode.Tag = "priroRoArrangement2.db" Then
             ' Shared-folder dbs are opened without the watching lock (aOpenCheck False).
             ' Users/AllUsers dbs must first win the lock in CheckStart.
-            LoadArrangement2Setting(GetPath(aNode), False)
+            If LoadArrangement2Setting(GetPath(aNode), False) = False Then
+                Exit Sub
+            End If
             mForm.tvSettingList2.Nodes.Clear()
             Dim vDb As New TreeViewSaveLoadForTreeDBClass(mForm.tvSettingList2, Nothing)
             vDb.TreeData = mForm.mArrangement2Setting
@@ -1056,6 +1061,11 @@ Public Class AppTreeAndPanelOfIniFile
                 mForm.mArrangement2Setting.BeginTransaction()
             Catch ex As Exception
                 mMsg.MessageOut("他のアプリケーションが設定を開いています。閉じてください。", "エラー", "")
+                ' The db is let go and the panel hidden, so nothing later edits or saves it as the
+                ' open settings file.
+                mForm.mArrangement2Setting.Disconnect()
+                mForm.mArrangement2Setting = Nothing
+                mForm.panelIniFile.Visible = False
                 Return False
             End Try
             UpdateSettingFileString2()
@@ -1478,6 +1488,7 @@ Public Class AppTreeAndPanelOfIniFile
                     Dim aLink2 As New DataSaveLoadForTreeDBClass()
                     Dim strBuf As String = System.Text.RegularExpressions.Regex.Replace(GetPath(mTvIniFileList.SelectedNode), "db$", "txt", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     aLink2.Save(aDb, strBuf, "")
+                    aDb.Disconnect()
 
 
                 ' Overwrites each scope's db, only where that scope's file already exists, with

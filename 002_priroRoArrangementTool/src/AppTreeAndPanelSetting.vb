@@ -50,7 +50,8 @@ Public Class AppTreeAndPanelSetting
 		Try
 			' Selecting the clicked node first makes the right-click menu act on the node under
 			' the cursor. A change of selection also raises AfterSelect, which builds the menu
-			' too.
+			' too. A click on empty space keeps the selection and its menu.
+			If mTvSettingList.GetNodeAt(e.X, e.Y) Is Nothing Then Exit Sub
 			mTvSettingList.SelectedNode = mTvSettingList.GetNodeAt(e.X, e.Y)
 			If e.Button = MouseButtons.Right Then
 				'右クリック時メニューを作成
@@ -112,6 +113,9 @@ Public Class AppTreeAndPanelSetting
 						' Procs are renamed by key, so RenameProc moves their entries in all three
 						' sets.
 						RenameProc(e.Node.Parent.Tag, e.Node.Name, e.Label)
+						' The node's key follows, as ShowSettingList would set it.
+						e.Node.Name = e.Label
+						e.Node.Tag = e.Label
 					End If
 				End If
 			End If

@@ -53,7 +53,9 @@ Public Class AppTreeAndPanelSetting2
     Private Sub TvSettingList_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles mTvSettingList.MouseClick
         Try
             ' The node under the pointer is selected before the menu is built, so the menu matches
-            ' the clicked node and not the previous selection.
+            ' the clicked node and not the previous selection. A click on empty space keeps the
+            ' selection and its menu.
+            If mTvSettingList.GetNodeAt(e.X, e.Y) Is Nothing Then Exit Sub
             mTvSettingList.SelectedNode = mTvSettingList.GetNodeAt(e.X, e.Y)
             If e.Button = Windows.Forms.MouseButtons.Right Then
                 '詳細設定情報
@@ -114,8 +116,8 @@ Public Class AppTreeAndPanelSetting2
                         mMsg.MessageOut("既に使用されている名前です。", "エラー", "")
                         e.CancelEdit = True
                     End If
-                ElseIf e.Node.Tag = "DatabaseType" OrElse e.Node.Tag = "MailServerType" Then
-                    'データベース名、メールサーバー名に重複があったら変更を許可しない
+                ElseIf e.Node.Tag = "DatabaseType" OrElse e.Node.Tag = "MailServerType" OrElse e.Node.Tag = "SequentialNumberType" Then
+                    'データベース名、メールサーバー名、連番名に重複があったら変更を許可しない
                     If mTreeCtrlOfSettingList.ExistsUniqueText(e.Node.Parent.Nodes, e.Label, "", e.Node) Then
                         mMsg.MessageOut("既に使用されている名前です。", "エラー", "")
                         e.CancelEdit = True
@@ -489,16 +491,19 @@ Public Class AppTreeAndPanelSetting2
     ''' then rebuild mContextMenu, so each branch below sets the target again after every paste.
     ''' </summary>
     Private Sub PasteProc(aFromSetting As TreeDBClass, aPosition As Integer)
-        ' Before: entries are pasted in reverse against the same target, so copy order is kept.
-        ' Copies A, B, C before X give C,X, then B,C,X, then A,B,C,X.
+        ' Before: entries are pasted in reverse, each before the one just pasted, so copy order is
+        ' kept. Copies A, B, C before X give C,X, then B,C,X, then A,B,C,X.
         If aPosition = 0 Then
             Dim KeyList As New List(Of String)
             For Each key As String In aFromSetting.Keys
                 KeyList.Add(key)
             Next
             KeyList.Reverse()
+            Dim CurrentNode As TreeNode = mContextMenu.TreeNode
             For Each key As String In KeyList
                 Call PasteProcSub(aFromSetting.Thread(key), aPosition)
+                CurrentNode = CurrentNode.PrevNode
+                mContextMenu.TreeNode = CurrentNode
             Next
         ElseIf aPosition = 1 Then
             ' After: the node after the target is the one just pasted, so the next entry lands

@@ -19,8 +19,9 @@ Public Class FormConfig
                 .RegisterObject("Err", "MsgBoxErr", New MsgboxMessage("priroRoArrangementTool", MessageBoxButtons.OK, MessageBoxIcon.Error, Me))
             End With
 
-            ' Fills both backup boxes with defaults beside each per-user settings file. For
-            ' example, if the file is X\priroRoArrangement.ini, the first box gets X\BackupIni.
+            ' Fills both backup boxes with defaults beside each per-user settings file, which the
+            ' saved folders then replace. For example, if the file is X\priroRoArrangement.ini, the
+            ' first box gets X\BackupIni.
             InitializeBackupFolder()
             mSetting = gConfig
             ' Edits made through this dialog stay inside this transaction until ButtonOK_Click
@@ -28,6 +29,8 @@ Public Class FormConfig
             mSetting.BeginTransaction()
             With mCtrl
                 .Group("Setting").AddControlName(NameOf(txtIniFileFolder))
+                .Group("Setting").AddControlName(NameOf(txtBackupFolder))
+                .Group("Setting").AddControlName(NameOf(txtBackupFolderV2))
 
                 .Load(mSetting, "Setting", Controls)
             End With
@@ -61,7 +64,7 @@ Public Class FormConfig
             ' This runs on every close, including after OK, so ButtonOK_Click must call Commit
             ' before Close or the saved settings are discarded here.
             mSetting.Rollback()     '内部レコードを Cancel する
-            DialogResult = DialogResult.Cancel
+            If DialogResult <> DialogResult.OK Then DialogResult = DialogResult.Cancel
             gFormConfig = Nothing
         Catch ex As Exception
             ErrorMessage(ex)

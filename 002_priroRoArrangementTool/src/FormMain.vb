@@ -613,6 +613,8 @@ Public Class FormMain
                 End With
             End If
         Catch ex As Exception
+            ' A failed reload must not leave the file tree disabled.
+            Me.tvIniFileList.Enabled = True
         End Try
     End Sub
 

@@ -14,10 +14,9 @@ Namespace BelvoRo.VB
         Public Delegate Sub dClick(ByVal sender As Object, ByVal e As EventArgs)
 
         ''' <summary>
-        ''' There is one field for the whole menu. Each click-enabled AddMenu overwrites it, so
-        ''' every item built by this instance invokes the delegate from the most recent call.
+        ''' The delegate each click-enabled AddMenu was given, kept per item.
         ''' </summary>
-        Private mClick As dClick
+        Private mClick As New Dictionary(Of ToolStripItem, dClick)
 
         Protected mForm As Form
         Protected mSourceControl As Control
@@ -102,6 +101,7 @@ Namespace BelvoRo.VB
             ' This drops anything still in the collection that is neither a menu item nor a
             ' separator. Those items are not disposed.
             mContextMenuStrip.Items.Clear()
+            mClick.Clear()
         End Sub
 
         '---------------------------------------------------------------------------
@@ -183,8 +183,8 @@ Namespace BelvoRo.VB
                 .ShortcutKeys = vShortCutkeys
                 .Enabled = vEnabled
             End With
-            mClick = vClick
-            ' Every item gets the same dispatcher, which forwards to mClick.
+            mClick(mItem) = vClick
+            ' Every item gets the same dispatcher, which forwards to the item's own delegate.
             AddHandler mItem.Click, AddressOf mCustom01_Click
             Return mItem
         End Function
@@ -206,9 +206,9 @@ Namespace BelvoRo.VB
         End Function
 
         Private Sub mCustom01_Click(ByVal sender As Object, ByVal e As EventArgs)
-            ' mClick is always assigned before this handler is attached, but it is Nothing if the
-            ' caller passed Nothing.
-            mClick.Invoke(sender, e)
+            ' The item's delegate is always stored before this handler is attached, but it is
+            ' Nothing if the caller passed Nothing.
+            mClick(CType(sender, ToolStripItem)).Invoke(sender, e)
         End Sub
 
         Private Sub mContextMenuStrip_Opening(ByVal sender As Object, ByVal e As CancelEventArgs) Handles mContextMenuStrip.Opening

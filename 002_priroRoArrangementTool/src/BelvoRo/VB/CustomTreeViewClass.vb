@@ -17,8 +17,8 @@ Partial Public Class CustomTreeViewClass
     Private Const TVM_SETITEM As Integer = TV_FIRST + 63
 
     ''' <summary>
-    ''' With CheckBoxes on, True widens the images once; False turns boxes off and restores the
-    ''' saved list.
+    ''' True turns CheckBoxes on and widens the images once; False turns boxes off and restores
+    ''' the saved list.
     ''' </summary>
     Public WriteOnly Property CheckBoxesWithMargin() As Boolean
         Set(ByVal value As Boolean)
@@ -39,7 +39,7 @@ Partial Public Class CustomTreeViewClass
             Else
                 If value Then
                     fAction = True
-                    fShowMargin = False
+                    fShowMargin = True
                 End If
             End If
             If fAction = True Then
@@ -59,16 +59,16 @@ Partial Public Class CustomTreeViewClass
                         ImageList.ImageSize = size
                         ImageList.ColorDepth = imageListOriginal.ColorDepth
 
-                        ' Same order as the saved list, so index positions stay valid.
-                        Dim keys = imageListOriginal.Images.Keys.GetEnumerator()
-                        While keys.MoveNext
-                            Dim key As String = keys.Current()
+                        ' Same order as the saved list, so index positions stay valid. Images are
+                        ' read by index, since those added without a key share the key "".
+                        Dim keys = imageListOriginal.Images.Keys
+                        For i As Integer = 0 To keys.Count - 1
                             Dim bitmap As New Bitmap(size.Width, size.Height)
                             Using g As Graphics = Graphics.FromImage(bitmap)
-                                g.DrawImage(imageListOriginal.Images(key), offset)
+                                g.DrawImage(imageListOriginal.Images(i), offset)
                             End Using
-                            ImageList.Images.Add(key, bitmap)
-                        End While
+                            ImageList.Images.Add(keys(i), bitmap)
+                        Next
                     End If
                 Else
                     If CheckBoxes Then
