@@ -1,9 +1,4 @@
 Option Strict Off
-Imports DocumentToolOfeDocArrangement.Common
-Imports DocumentToolOfeDocArrangement.ExecutionTemplate
-Imports DocumentToolOfeDocArrangement.ItemProperty
-Imports DocumentToolOfeDocArrangement.OpenXdwBox
-Imports DocumentToolOfeDocArrangement.LoopFileBox
 Imports DocumentToolOfeDocArrangement.BelvoRo.VB
 
 Partial Public Class FormMain
@@ -162,8 +157,7 @@ Partial Public Class FormMain
     ''' </summary>
     Private Sub MacroProc(aTemplate As DataClass, aSetting As TreeDBClass)
         With aSetting
-            Dim wTmp As String = .Thread("txtMacroSource").DataValue("Text")
-            aTemplate.AddData(wTmp, "MacroSource")
+            aTemplate.AddData(.Thread("txtMacroSource").DataValue("Text"), "MacroSource")
         End With
     End Sub
 
