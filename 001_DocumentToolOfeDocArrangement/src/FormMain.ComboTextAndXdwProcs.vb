@@ -5,11 +5,6 @@ Imports DocumentToolOfeDocArrangement.BelvoRo.VB
 Partial Public Class FormMain
     Inherits Form
 
-#Region "macro data"
-
-#End Region
-
-
 #Region "CreateMacroData"
     ''' <summary>
     ''' Resolves the text a macro template shows for a saved combo box. The order is: stored
@@ -24,46 +19,46 @@ Partial Public Class FormMain
             Return ""
         End If
 
-        Dim mText As String = aThread.DataValue("Text")
+        Dim wText As String = aThread.DataValue("Text")
         ' Stored display text wins over any lookup, so a combo saved with its text never goes
         ' through the maps.
-        If mText <> "" Then
-            Return mText
+        If wText <> "" Then
+            Return wText
         End If
 
-        Dim mSelectedValue As String = aThread.DataValue("SelectedValue")
+        Dim wSelectedValue As String = aThread.DataValue("SelectedValue")
         ' With neither text nor a selected value, the template gets an empty string rather
         ' than a mapped default.
-        If mSelectedValue = "" Then
+        If wSelectedValue = "" Then
             Return ""
         End If
 
         ' The control name is part of the key, so the same selected value can read differently
         ' in different combos.
-        Dim mKey As String = aName & vbTab & mSelectedValue
-        If mComboTextMap.ContainsKey(mKey) Then
-            Return mComboTextMap(mKey)
+        Dim wKey As String = aName & vbTab & wSelectedValue
+        If mComboTextMap.ContainsKey(wKey) Then
+            Return mComboTextMap(wKey)
         End If
 
         ' A suffix match, so every colour combo (BackColor, ForeColor, BorderColor, FillColor)
         ' takes this branch without being listed.
         If aName.EndsWith("Color") Then
-            If mColorTextMap.ContainsKey(mSelectedValue) Then
-                Return mColorTextMap(mSelectedValue)
+            If mColorTextMap.ContainsKey(wSelectedValue) Then
+                Return mColorTextMap(wSelectedValue)
             End If
 
-            Dim mValue As Integer
+            Dim wValue As Integer
             ' An unnamed colour value in 0..&HFFFFFF is shown as six-digit hex: "255" gives
             ' "#0000FF", "16711680" gives "#FF0000". Negative, larger or non-numeric values
             ' fall through unchanged.
-            If Integer.TryParse(mSelectedValue, mValue) AndAlso mValue >= 0 AndAlso mValue <= &HFFFFFF Then
-                Return String.Format("#{0:X6}", mValue)
+            If Integer.TryParse(wSelectedValue, wValue) AndAlso wValue >= 0 AndAlso wValue <= &HFFFFFF Then
+                Return String.Format("#{0:X6}", wValue)
             End If
         End If
 
         ' With no mapping, the raw selected value is returned, so an unknown choice still
         ' reaches the template instead of becoming empty.
-        Return mSelectedValue
+        Return wSelectedValue
     End Function
 
     ''' <summary>
@@ -277,14 +272,14 @@ Partial Public Class FormMain
             ' Each saved area rectangle becomes its own unnamed child under "List". An empty
             ' list view adds no "List" entries.
             With .ThreadOfPath("\livOcrAreaRectsList\ListViewItem\")
-                For Each mKey In .Keys
-                    Dim mList As DataClass = aTemplate.CreateThread("List").CreateThread("")
+                For Each wKey In .Keys
+                    Dim wList As DataClass = aTemplate.CreateThread("List").CreateThread("")
                     ' The first column's value is stored under the item's own key and is
                     ' written to the template as "Text".
-                    mList.AddData(.Thread(mKey).Thread("SubItem").DataValue(mKey), "Text")
-                    mList.AddData(.Thread(mKey).Thread("SubItem").DataValue("Y"), "Y")
-                    mList.AddData(.Thread(mKey).Thread("SubItem").DataValue("Width"), "Width")
-                    mList.AddData(.Thread(mKey).Thread("SubItem").DataValue("Height"), "Height")
+                    wList.AddData(.Thread(wKey).Thread("SubItem").DataValue(wKey), "Text")
+                    wList.AddData(.Thread(wKey).Thread("SubItem").DataValue("Y"), "Y")
+                    wList.AddData(.Thread(wKey).Thread("SubItem").DataValue("Width"), "Width")
+                    wList.AddData(.Thread(wKey).Thread("SubItem").DataValue("Height"), "Height")
                 Next
             End With
         End With
