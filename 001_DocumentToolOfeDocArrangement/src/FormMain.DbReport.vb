@@ -16,7 +16,7 @@ Partial Public Class FormMain
             Dim wkFileStream As New FileStreamClass
             wkFileStream.Encoding = Encoding.GetEncoding("utf-8")
             Call wkFileStream.ReadToEnd(CommonLibClass.GetAppPath + "\Template2.html")
-            Dim wkHtmlTemplateStr As String = CType(wkFileStream.Data(0), String)
+            Dim wkHtmlTemplateStr As String = wkFileStream.Data(0)
             ' The marker is stripped from the template text before tokenizing, so it never reaches
             ' the parsed template.
             wkHtmlTemplateStr = Replace(wkHtmlTemplateStr, "<!--HTML Template-->", "")
@@ -75,12 +75,12 @@ Partial Public Class FormMain
                                 ' SearchSubFolder is only added when the stored UnderFolder text
                                 ' matches this literal exactly; any other value leaves the key
                                 ' absent rather than setting it to "False".
-                                If wkTreeDb.Thread("livWatchFolder").Thread("ListViewItem").Thread(wkTmpKey).thread("SubItem").DataValue("UnderFolder") = "する" Then
+                                If wkTreeDb.Thread("livWatchFolder").Thread("ListViewItem").Thread(wkTmpKey).Thread("SubItem").DataValue("UnderFolder") = "する" Then
                                     wkSearchFolder.AddData("True", "SearchSubFolder")
                                 End If
-                                wkSearchFolder.AddData(wkTreeDb.Thread("livWatchFolder").Thread("ListViewItem").Thread(wkTmpKey).thread("SubItem").DataValue("File"), "SearchFileExt")
-                                If wkTreeDb.Thread("livWatchFolder").Thread("ListViewItem").Thread(wkTmpKey).thread("SubItem").Exists("FolderRegexp") Then
-                                    wkSearchFolder.AddData(wkTreeDb.Thread("livWatchFolder").Thread("ListViewItem").Thread(wkTmpKey).thread("SubItem").DataValue("FolderRegexp"), "SearchFileFolderRegexp")
+                                wkSearchFolder.AddData(wkTreeDb.Thread("livWatchFolder").Thread("ListViewItem").Thread(wkTmpKey).Thread("SubItem").DataValue("File"), "SearchFileExt")
+                                If wkTreeDb.Thread("livWatchFolder").Thread("ListViewItem").Thread(wkTmpKey).Thread("SubItem").Exists("FolderRegexp") Then
+                                    wkSearchFolder.AddData(wkTreeDb.Thread("livWatchFolder").Thread("ListViewItem").Thread(wkTmpKey).Thread("SubItem").DataValue("FolderRegexp"), "SearchFileFolderRegexp")
                                 Else
                                     wkSearchFolder.AddData("", "SearchFileFolderRegexp")
                                 End If
@@ -265,12 +265,11 @@ Partial Public Class FormMain
     Private Sub ReadMailServerSetting(template As DataClass,
                                       wkTreeDb As TreeDBClass)
         Dim wkAutoNo As Integer = 1
-        Dim wkData1 As DataClass = template
         For Each wkKey As String In wkTreeDb.Keys()
             If wkTreeDb.DataType(wkKey) = TreeDBClass.eDataType.Thread Then  '上のKeyがスレッドであれば
                 If wkTreeDb.Thread(wkKey).DataValue("ThreadType") = "Node" Then  'スレッドの属性がNodeなら,
                     Dim wkSettingName As String = wkTreeDb.Thread(wkKey).DataValue("Text")
-                    Dim wkData As DataClass = wkData1.CreateThread(CStr(wkAutoNo))
+                    Dim wkData As DataClass = template.CreateThread(CStr(wkAutoNo))
                     wkData.AddData(wkSettingName, "Name")
                     Dim wkTreeDb1 As TreeDBClass = wkTreeDb.Thread(wkKey).Thread("MailServerType")
                     wkData.AddData(wkTreeDb1.Thread("txtMailServerSmtpServer").DataValue("Text"), "txtMailServerSmtpServer")
@@ -284,7 +283,6 @@ Partial Public Class FormMain
                 End If
             End If
         Next
-        wkData1 = Nothing
     End Sub
     ''' <summary>
     ''' Adds one numbered entry per Node child of the sequence number list, starting at 1. Each
@@ -294,12 +292,11 @@ Partial Public Class FormMain
                                             wkTreeDb As TreeDBClass)
         Dim wkAutoNo As Integer = 1
         Dim wkData As DataClass = Nothing
-        Dim wkData1 As DataClass = template
         For Each wkKey As String In wkTreeDb.Keys()
             If wkTreeDb.DataType(wkKey) = TreeDBClass.eDataType.Thread Then  '上のKeyがスレッドであれば
                 If wkTreeDb.Thread(wkKey).DataValue("ThreadType") = "Node" Then  'スレッドの属性がNodeなら,
                     Dim wkSettingName As String = wkTreeDb.Thread(wkKey).DataValue("Text")
-                    wkData = wkData1.CreateThread(CStr(wkAutoNo))
+                    wkData = template.CreateThread(CStr(wkAutoNo))
                     wkData.AddData(wkSettingName, "Name")
                     Dim wkTreeDb1 As TreeDBClass = wkTreeDb.Thread(wkKey).Thread("SequentialNumberType")
                     wkData.AddData(wkTreeDb1.Thread("txtSeqNumber").DataValue("Text"), "txtSeqNumber")
@@ -322,7 +319,6 @@ Partial Public Class FormMain
                 End If
             End If
         Next
-        wkData1 = Nothing
     End Sub
     ''' <summary>
     ''' Adds one numbered entry per Node child of the database list, starting at 1. Each entry's
@@ -332,12 +328,11 @@ Partial Public Class FormMain
                                     wkTreeDb As TreeDBClass)
         Dim wkAutoNo As Integer = 1
         Dim wkData As DataClass = Nothing
-        Dim wkData1 As DataClass = template
         For Each wkKey As String In wkTreeDb.Keys()
             If wkTreeDb.DataType(wkKey) = TreeDBClass.eDataType.Thread Then  '上のKeyがスレッドであれば
                 If wkTreeDb.Thread(wkKey).DataValue("ThreadType") = "Node" Then  'スレッドの属性がNodeなら,
                     Dim wkSettingName As String = wkTreeDb.Thread(wkKey).DataValue("Text")
-                    wkData = wkData1.CreateThread(CStr(wkAutoNo))
+                    wkData = template.CreateThread(CStr(wkAutoNo))
                     wkData.AddData(wkSettingName, "Name")
                     Dim wkTreeDb1 As TreeDBClass = wkTreeDb.Thread(wkKey).Thread("DatabaseType")
                     wkData.AddData(wkTreeDb1.Thread("txtDatabaseUserDbPath").DataValue("Text"), "txtDatabaseUserDbPath")
@@ -354,6 +349,5 @@ Partial Public Class FormMain
                 End If
             End If
         Next
-        wkData1 = Nothing
     End Sub
 End Class

@@ -16,7 +16,7 @@ Partial Public Class FormMain
             Dim wkFileStream As New FileStreamClass
             wkFileStream.Encoding = Encoding.GetEncoding("utf-8")
             Call wkFileStream.ReadToEnd(CommonLibClass.GetAppPath + "\Template.html")
-            Dim wkHtmlTemplateStr As String = Replace(CType(wkFileStream.Data(0), String), "<!--HTML Template-->", "")
+            Dim wkHtmlTemplateStr As String = Replace(wkFileStream.Data(0), "<!--HTML Template-->", "")
             Dim wkHtmlTemplate As New ParseOfHtmlTemplateClass(New StringTokenizerOfHtmlTemplateClass(wkHtmlTemplateStr))
             Dim wkTemplate As DataClass = wkHtmlTemplate.Data
             wkTemplate.AddData(Format(Date.Today, "yyyy/MM/dd"), "WriteDate")

@@ -27,7 +27,6 @@ Partial Public Class FormMain
                             )
 
         Dim thread As DataClass = Nothing
-        Dim target As DataClass = template
 
         ' Keys order sets both the job numbers and the order of the tree entries.
         For Each wKey As String In wkTreeDb.Keys
@@ -47,7 +46,7 @@ Partial Public Class FormMain
                     ' 処理スレッド
                     ' 処理スレッドIDにより書式処理分け
                     '
-                    thread = target.CreateThread(i)
+                    thread = template.CreateThread(i)
                     '
                     thread.AddData(wName, "Name")
 
@@ -260,7 +259,6 @@ Partial Public Class FormMain
             End If
         Next
 
-        target = Nothing
     End Sub
 
     ' *******************************************************************
@@ -277,7 +275,6 @@ Partial Public Class FormMain
 
         ' 指定されたシートから、すべてのプロシージャ設定読み込みを実施
         Dim thread As DataClass = Nothing
-        Dim target As DataClass = template
 
         For Each wKey As String In wkTreeDb.Keys
 
@@ -292,7 +289,7 @@ Partial Public Class FormMain
                 '
                 ' 処理スレッドID
                 '
-                thread = target.CreateThread(i)
+                thread = template.CreateThread(i)
                 '
                 thread.AddData(wName, "Name")
                 ' Title text and icon come from the tag alone, so they are stored even for tags
@@ -428,7 +425,6 @@ Partial Public Class FormMain
 
         Next
 
-        target = Nothing
     End Sub
 
 End Class

@@ -54,8 +54,6 @@ Partial Public Class FormMain
                 txtOutputFilePath.Text = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(txtIniFilePath.Text), "priroRoArrangement仕様書.html")
             End If
         Catch ex As Exception
-            Me.Invoke(Sub()
-                      End Sub)
         End Try
     End Sub
 
@@ -108,8 +106,6 @@ Partial Public Class FormMain
             aCtrlSaveLoadClass.Load(mSetting, "", Nothing)
 
         Catch ex As Exception
-            Me.Invoke(Sub()
-                      End Sub)
         End Try
     End Sub
 
@@ -131,8 +127,6 @@ Partial Public Class FormMain
             aSave.Save(mSetting, mIniFilePath, "Setting")
 
         Catch ex As Exception
-            Me.Invoke(Sub()
-                      End Sub)
         End Try
     End Sub
 
@@ -302,8 +296,6 @@ Partial Public Class FormMain
                 writeHtml()
             ElseIf System.IO.Path.GetFileName(aInputPath).ToLower() = "priroroarrangement2.db" Then
                 If Not System.IO.File.Exists(aInputPath) Then
-                    Me.Invoke(Sub()
-                              End Sub)
                     Return
                 End If
                 Dim aFolder As String = System.IO.Path.GetDirectoryName(aInputPath)
