@@ -324,12 +324,12 @@ Public Class AppTreeAndPanelOfIniFile
                             mForm.AppTreeAndPanelOfGlobalData.SaveGlobalTreeSetting()
                             CheckSaveIniFile()
                             If mForm.mCurrentGlobalDataLocalSetting IsNot Nothing Then
-                                Dim aLink5 As New TreeViewSaveLoadForTreeDBClass(mForm.tvSettingList, mForm.mCurrentGlobalDataLocalSetting.CreateThread("tvSettingList_Expanded"))
+                                Dim aLink As New TreeViewSaveLoadForTreeDBClass(mForm.tvSettingList, mForm.mCurrentGlobalDataLocalSetting.CreateThread("tvSettingList_Expanded"))
                                 gConfigInfo.BeginTransaction()
-                                aLink5.SaveTreeViewExpanded(mForm.tvSettingList.Nodes, vbTab)
+                                aLink.SaveTreeViewExpanded(mForm.tvSettingList.Nodes, vbTab)
                                 gConfigInfo.Commit()
                                 gConfigInfo.CloseTemporarily()
-                                aLink5.SaveSeletedNode(vbTab)
+                                aLink.SaveSelectedNode(vbTab)
                             End If
                         End If
                     End If
@@ -1107,10 +1107,10 @@ Public Class AppTreeAndPanelOfIniFile
                 Dim vAllUsersDb As TreeDBClass
 
                 vAllUsersDb = New TreeDBClass(mArrangement2AllUsersIniFilePath, 256)
-                Dim uUserTime As String = vAllUsersDb.CreateThread("BasicState").DataValue("設定保存日時")
-                Dim uUserMainTime As String = mForm.mArrangement2Setting.CreateThread("BasicState").DataValue("設定保存日時")
+                Dim vAllUsersTime As String = vAllUsersDb.CreateThread("BasicState").DataValue("設定保存日時")
+                Dim vCurrentTime As String = mForm.mArrangement2Setting.CreateThread("BasicState").DataValue("設定保存日時")
                 vAllUsersDb.Disconnect()
-                If uUserMainTime <> uUserTime Then
+                If vCurrentTime <> vAllUsersTime Then
                     mMsg.MessageOut("UsersフォルダとAll Usersフォルダの設定ファイルが同一ではありません。確認してください。", "エラー", "")
                 End If
             End If
@@ -1438,9 +1438,9 @@ Public Class AppTreeAndPanelOfIniFile
                             End If
                             Clipboard.SetFileDropList(vSc)
                             Dim vColl As New List(Of String)
-                            Dim uSt As Specialized.StringEnumerator = vSc.GetEnumerator
-                            Do While uSt.MoveNext
-                                vColl.Add(uSt.Current)
+                            Dim vSt As Specialized.StringEnumerator = vSc.GetEnumerator
+                            Do While vSt.MoveNext
+                                vColl.Add(vSt.Current)
                             Loop
                             mMsg.MessageOut("クリップボードにコピーしました。(" & String.Join(",", vColl.ToArray) & ")", "正常", "")
                         Case "priroRoArrangement2\AllUsers\priroRoArrangement2.db"
@@ -1451,9 +1451,9 @@ Public Class AppTreeAndPanelOfIniFile
                             End If
                             Clipboard.SetFileDropList(vSc)
                             Dim vColl As New List(Of String)
-                            Dim uSt As Specialized.StringEnumerator = vSc.GetEnumerator
-                            Do While uSt.MoveNext
-                                vColl.Add(uSt.Current)
+                            Dim vSt As Specialized.StringEnumerator = vSc.GetEnumerator
+                            Do While vSt.MoveNext
+                                vColl.Add(vSt.Current)
                             Loop
                             mMsg.MessageOut("クリップボードにコピーしました。(" & String.Join(",", vColl.ToArray) & ")", "正常", "")
                         Case Else
@@ -1485,9 +1485,9 @@ Public Class AppTreeAndPanelOfIniFile
                     Dim aVal As String
                     aVal = GetPath(mTvIniFileList.SelectedNode)
                     Dim aDb As New TreeDBClass(GetPath(mTvIniFileList.SelectedNode), 256)
-                    Dim aLink2 As New DataSaveLoadForTreeDBClass()
+                    Dim vDbSave As New DataSaveLoadForTreeDBClass()
                     Dim strBuf As String = System.Text.RegularExpressions.Regex.Replace(GetPath(mTvIniFileList.SelectedNode), "db$", "txt", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                    aLink2.Save(aDb, strBuf, "")
+                    vDbSave.Save(aDb, strBuf, "")
                     aDb.Disconnect()
 
 
@@ -1544,8 +1544,8 @@ Public Class AppTreeAndPanelOfIniFile
                                 'Arrangement2Schedule.dbも存在すれば削除
                                 Dim aArrangement2ScheduleIniFilePath As String = aIniFilePath.Replace("priroRoArrangement2.db", "priroRoArrangement2Schedule.db")
                                 If System.IO.File.Exists(aArrangement2ScheduleIniFilePath) = True Then
-                                    If Me.mForm.mArrangement2SchduleSetting IsNot Nothing Then
-                                        Me.mForm.mArrangement2SchduleSetting.Disconnect()
+                                    If Me.mForm.mArrangement2ScheduleSetting IsNot Nothing Then
+                                        Me.mForm.mArrangement2ScheduleSetting.Disconnect()
                                     End If
                                     FileSystemClass.DeleteFile(aArrangement2ScheduleIniFilePath, 5)
                                 End If

@@ -33,7 +33,7 @@ Public Class AppTreeAndPanelSetting
 			'キー操作も処理するのでコンテキストメニューの表示中は処理しない
 			If mContextMenu Is Nothing Or (mContextMenu IsNot Nothing AndAlso mContextMenu.IsShowing = False) Then
 				'ノードの選択時メニューを作成
-				CreateContextMenuOfSttingList(mTvSettingList.SelectedNode)
+				CreateContextMenuOfSettingList(mTvSettingList.SelectedNode)
 				If mContextMenu IsNot Nothing Then
 					mTvSettingList.ContextMenuStrip = mContextMenu.ContextMenuStrip
 				Else
@@ -55,7 +55,7 @@ Public Class AppTreeAndPanelSetting
 			mTvSettingList.SelectedNode = mTvSettingList.GetNodeAt(e.X, e.Y)
 			If e.Button = MouseButtons.Right Then
 				'右クリック時メニューを作成
-				CreateContextMenuOfSttingList(mTvSettingList.SelectedNode)
+				CreateContextMenuOfSettingList(mTvSettingList.SelectedNode)
 				If mContextMenu IsNot Nothing Then
 					mTvSettingList.ContextMenuStrip = mContextMenu.ContextMenuStrip
 					mContextMenu.ContextMenuStrip.Show(mTvSettingList, New Point(e.X, e.Y))
@@ -294,7 +294,7 @@ Public Class AppTreeAndPanelSetting
 	''' </summary>
 	Private Sub SwapData(aTargetThread As DataClass, aNode1 As TreeNode, aNode2 As TreeNode)
 		Dim vOnThread As DataClass = aTargetThread
-		Dim vChaged As Boolean = False
+		Dim vChanged As Boolean = False
 		Dim vNode1Path = "\" & aNode1.Name & "\"
 		Dim vNode2Path = "\" & aNode2.Name & "\"
 		' The indexer result is read as the entry's position in the set.
@@ -306,9 +306,9 @@ Public Class AppTreeAndPanelSetting
 			Dim vWorkNumber As Integer = vNumber2
 			vNumber2 = vNumber1
 			vNumber1 = vWorkNumber
-			' vChaged records that aNode1 was the later one, which decides which run is written
+			' vChanged records that aNode1 was the later one, which decides which run is written
 			' back first.
-			vChaged = True
+			vChanged = True
 		End If
 
 		Dim vMovingNodes1 As New DataClass
@@ -332,7 +332,7 @@ Public Class AppTreeAndPanelSetting
 			vOnThread.RemoveData(vProcNodePath)
 		Next
 
-		If vChaged = False Then
+		If vChanged = False Then
 			Dim vCount As Integer = 0
 			For Each vName In vMovingNodes2.Key
 				vOnThread.InsertThread(vNumber1 + vCount, vName)
@@ -370,7 +370,7 @@ Public Class AppTreeAndPanelSetting
 		End If
 	End Sub
 
-	Private Sub CreateContextMenuOfSttingList(aNode As TreeNode)
+	Private Sub CreateContextMenuOfSettingList(aNode As TreeNode)
 		'Callbackの定義
 		Dim vCallBack As New BaseContextMenuClass.dClick(AddressOf ContextMenuOfSettingList_Click)
 
@@ -465,7 +465,7 @@ Public Class AppTreeAndPanelSetting
 						NodeMove(-1, mForm.tvSettingList, mTreeCtrlOfSettingList)
 						MenuEnabled(sender, True)
 						'コンテキストメニューの再作成
-						CreateContextMenuOfSttingList(mForm.tvSettingList.SelectedNode)
+						CreateContextMenuOfSettingList(mForm.tvSettingList.SelectedNode)
 						If mContextMenu IsNot Nothing Then
 							mForm.tvSettingList.ContextMenuStrip = mContextMenu.ContextMenuStrip
 						End If
@@ -476,7 +476,7 @@ Public Class AppTreeAndPanelSetting
 						NodeMove(1, mForm.tvSettingList, mTreeCtrlOfSettingList)
 						MenuEnabled(sender, True)
 						'コンテキストメニューの再作成
-						CreateContextMenuOfSttingList(mForm.tvSettingList.SelectedNode)
+						CreateContextMenuOfSettingList(mForm.tvSettingList.SelectedNode)
 						If mContextMenu IsNot Nothing Then
 							mForm.tvSettingList.ContextMenuStrip = mContextMenu.ContextMenuStrip
 						End If
@@ -563,22 +563,22 @@ Public Class AppTreeAndPanelSetting
 					Dim vSaveLoad As New BelvoRo.VB.TreeViewSaveLoadClass(mForm.tvSettingList)
 					vSaveLoad.SaveTreeViewExpanded(mForm.tvSettingList.Nodes)
 					Dim vIndex As Integer = mForm.tvSettingList.SelectedNode.Index
-					Dim vIndexl As Integer = mForm.tvSettingList.SelectedNode.Parent.Index
+					Dim vParentIndex As Integer = mForm.tvSettingList.SelectedNode.Parent.Index
 					ShowSettingList()
 					vSaveLoad.LoadTreeViewExpanded()
 					' Reselects whatever node now sits at the target's old position under the same
 					' setting.
-					mForm.tvSettingList.SelectedNode = mForm.tvSettingList.Nodes.Item(0).Nodes.Item(vIndexl).Nodes.Item(vIndex)
+					mForm.tvSettingList.SelectedNode = mForm.tvSettingList.Nodes.Item(0).Nodes.Item(vParentIndex).Nodes.Item(vIndex)
 
 				Case "PasteProcAfter"	'処理部品貼り付け（後）
 					PasteProc(eNodeLocation.NextNode)
 					Dim vSaveLoad As New BelvoRo.VB.TreeViewSaveLoadClass(mForm.tvSettingList)
 					vSaveLoad.SaveTreeViewExpanded(mForm.tvSettingList.Nodes)
 					Dim vIndex As Integer = mForm.tvSettingList.SelectedNode.Index
-					Dim vIndexl As Integer = mForm.tvSettingList.SelectedNode.Parent.Index
+					Dim vParentIndex As Integer = mForm.tvSettingList.SelectedNode.Parent.Index
 					ShowSettingList()
 					vSaveLoad.LoadTreeViewExpanded()
-					mForm.tvSettingList.SelectedNode = mForm.tvSettingList.Nodes.Item(0).Nodes.Item(vIndexl).Nodes.Item(vIndex)
+					mForm.tvSettingList.SelectedNode = mForm.tvSettingList.Nodes.Item(0).Nodes.Item(vParentIndex).Nodes.Item(vIndex)
 
 				Case "PasteProcInner"	'処理部品貼り付け（内部）
 					PasteProc(eNodeLocation.InnerEndNode)
@@ -696,7 +696,7 @@ Public Class AppTreeAndPanelSetting
 	''' at 4, three entries land at 5, 6 and 7.
 	''' </summary>
 	Private Sub PasteProc(nodeLocation As eNodeLocation)
-		Dim vProcCopyClipbord = gConfigInfo.CreateThread("ProcCopy")
+		Dim vProcCopyClipboard = gConfigInfo.CreateThread("ProcCopy")
 		Dim vTargetNode As TreeNode = mContextMenu.TreeNode
 		Dim vSettingName As String
 		' Pasting into a setting that already has procs becomes pasting after its last proc.
@@ -711,10 +711,10 @@ Public Class AppTreeAndPanelSetting
 		End If
 		Dim vCount As Integer = 0
 
-		For Each vKey In vProcCopyClipbord.Keys()
+		For Each vKey In vProcCopyClipboard.Keys()
 			vKey = vKey.Replace("\\", "\")
-			Dim vProcName As String = vProcCopyClipbord.Thread(vKey).DataValue("ProcName")
-			Dim vSettingNameOnCoilerBord As String = vProcCopyClipbord.Thread(vKey).DataValue("SettingName")
+			Dim vProcName As String = vProcCopyClipboard.Thread(vKey).DataValue("ProcName")
+			Dim vSettingNameOnClipBoard As String = vProcCopyClipboard.Thread(vKey).DataValue("SettingName")
 			Dim vNumber As Integer = 0
 			Dim vNewProcName As String = ""
 
@@ -735,7 +735,7 @@ Public Class AppTreeAndPanelSetting
 					mForm.mArrangementSettingProcSet.Thread(vSettingName).InsertThread(vNumber + vCount + 1, vNewProcName)
 			End Select
 
-			Dim vProcNameOnClipBoard As String = "\" & vSettingNameOnCoilerBord & "\" & vProcName & "\"
+			Dim vProcNameOnClipBoard As String = "\" & vSettingNameOnClipBoard & "\" & vProcName & "\"
 			Dim vProcNameOnMemory As String = "\" & vSettingName & "\" & vNewProcName & "\"
 
 			Dim vKeyOfTreeNodeTarget As String = ""
@@ -746,11 +746,11 @@ Public Class AppTreeAndPanelSetting
 
 			Select Case nodeLocation
 				Case eNodeLocation.InnerEndNode
-					vProcCopyClipbord.Thread(vKey).Thread("ProcPropertySet").Thread(vProcNameOnClipBoard).ThreadOfDataClass(mForm.mArrangementSettingProcPropertySet.CreateThread(vProcNameOnMemory))
+					vProcCopyClipboard.Thread(vKey).Thread("ProcPropertySet").Thread(vProcNameOnClipBoard).ThreadOfDataClass(mForm.mArrangementSettingProcPropertySet.CreateThread(vProcNameOnMemory))
 				Case eNodeLocation.PreviousNode
-					vProcCopyClipbord.Thread(vKey).Thread("ProcPropertySet").Thread(vProcNameOnClipBoard).ThreadOfDataClass(mForm.mArrangementSettingProcPropertySet.InsertThread(vNumber, vProcNameOnMemory))
+					vProcCopyClipboard.Thread(vKey).Thread("ProcPropertySet").Thread(vProcNameOnClipBoard).ThreadOfDataClass(mForm.mArrangementSettingProcPropertySet.InsertThread(vNumber, vProcNameOnMemory))
 				Case eNodeLocation.NextNode
-					vProcCopyClipbord.Thread(vKey).Thread("ProcPropertySet").Thread(vProcNameOnClipBoard).ThreadOfDataClass(mForm.mArrangementSettingProcPropertySet.InsertThread(vNumber + vCount + 1, vProcNameOnMemory))
+					vProcCopyClipboard.Thread(vKey).Thread("ProcPropertySet").Thread(vProcNameOnClipBoard).ThreadOfDataClass(mForm.mArrangementSettingProcPropertySet.InsertThread(vNumber + vCount + 1, vProcNameOnMemory))
 			End Select
 
 			' A proc's text must equal its key, so Text is overwritten with the possibly renamed
@@ -763,11 +763,11 @@ Public Class AppTreeAndPanelSetting
 
 			Select Case nodeLocation
 				Case eNodeLocation.InnerEndNode
-					vProcCopyClipbord.Thread(vKey).Thread("DetailSet").Thread(vProcNameOnClipBoard).ThreadOfDataClass(mForm.mArrangementSettingDetailSet.CreateThread(vProcNameOnMemory))
+					vProcCopyClipboard.Thread(vKey).Thread("DetailSet").Thread(vProcNameOnClipBoard).ThreadOfDataClass(mForm.mArrangementSettingDetailSet.CreateThread(vProcNameOnMemory))
 				Case eNodeLocation.PreviousNode
-					vProcCopyClipbord.Thread(vKey).Thread("DetailSet").Thread(vProcNameOnClipBoard).ThreadOfDataClass(mForm.mArrangementSettingDetailSet.InsertThread(vNumber, vProcNameOnMemory))
+					vProcCopyClipboard.Thread(vKey).Thread("DetailSet").Thread(vProcNameOnClipBoard).ThreadOfDataClass(mForm.mArrangementSettingDetailSet.InsertThread(vNumber, vProcNameOnMemory))
 				Case eNodeLocation.NextNode
-					vProcCopyClipbord.Thread(vKey).Thread("DetailSet").Thread(vProcNameOnClipBoard).ThreadOfDataClass(mForm.mArrangementSettingDetailSet.InsertThread(vNumber + vCount + 1, vProcNameOnMemory))
+					vProcCopyClipboard.Thread(vKey).Thread("DetailSet").Thread(vProcNameOnClipBoard).ThreadOfDataClass(mForm.mArrangementSettingDetailSet.InsertThread(vNumber + vCount + 1, vProcNameOnMemory))
 			End Select
 			vCount += 1
 
@@ -782,7 +782,7 @@ Public Class AppTreeAndPanelSetting
 	''' among the other settings. Only the ProcSet entry uses InsertThread at the target position.
 	''' </summary>
 	Private Sub PasteBatch(nodeLocation As eNodeLocation)
-		Dim vSettingCopyClipbord = gConfigInfo.CreateThread("SettingCopy")
+		Dim vSettingCopyClipboard = gConfigInfo.CreateThread("SettingCopy")
 		Dim vTargetNode As TreeNode = mContextMenu.TreeNode
 
 		If nodeLocation = eNodeLocation.InnerEndNode Then
@@ -793,11 +793,11 @@ Public Class AppTreeAndPanelSetting
 		End If
 		Dim vCount As Integer = 0
 
-		For Each vKey In vSettingCopyClipbord.Keys()
+		For Each vKey In vSettingCopyClipboard.Keys()
 			vKey = vKey.Replace("\\", "\")
 
-			Dim vSettingName As String = vSettingCopyClipbord.Thread(vKey).DataValue("SettingName")
-			Dim vSettingText As String = vSettingCopyClipbord.Thread(vKey).DataValue("SettingText")
+			Dim vSettingName As String = vSettingCopyClipboard.Thread(vKey).DataValue("SettingName")
+			Dim vSettingText As String = vSettingCopyClipboard.Thread(vKey).DataValue("SettingText")
 			Dim vNumber As Integer = 0
 			Dim vNewSettingName As String = ""
 			If nodeLocation <> eNodeLocation.InnerEndNode Then
@@ -818,17 +818,17 @@ Public Class AppTreeAndPanelSetting
 					vThread = mForm.mArrangementSettingProcSet.InsertThread(vNumber + vCount + 1, vNewSettingName)
 			End Select
 			vCount += 1
-			vSettingCopyClipbord.Thread(vKey).Thread("ProcSet").ThreadOfDataClass(vThread)
+			vSettingCopyClipboard.Thread(vKey).Thread("ProcSet").ThreadOfDataClass(vThread)
 
 			Dim vText As String = ""
-			For Each vReplaceKey In vSettingCopyClipbord.Thread(vKey).Thread("ProcPropertySet").Keys
+			For Each vReplaceKey In vSettingCopyClipboard.Thread(vKey).Thread("ProcPropertySet").Keys
 				vReplaceKey = vReplaceKey.Replace("\\", "\")
 				' The pattern drops the first path segment and keeps the rest, which is then
 				' re-rooted on the old and new keys. Example: "\Batch\p1\" keeps "\p1\" and
 				' becomes "\Batch2\p1\". "\Batch\" keeps "\" and becomes "\Batch2\".
 				Dim vReplaceKeyOnClipBoard As String = "\" & vSettingName & CommonLibClass.GetStringWithRegEx(vReplaceKey, "\\[^\\]+(.+)", RegexOptions.None)
 				Dim vReplaceKeyOnMemory As String = "\" & vNewSettingName & CommonLibClass.GetStringWithRegEx(vReplaceKey, "\\[^\\]+(.+)", RegexOptions.None)
-				vSettingCopyClipbord.Thread(vKey).Thread("ProcPropertySet").Thread(vReplaceKeyOnClipBoard).ThreadOfDataClass(mForm.mArrangementSettingProcPropertySet.CreateThread(vReplaceKeyOnMemory))
+				vSettingCopyClipboard.Thread(vKey).Thread("ProcPropertySet").Thread(vReplaceKeyOnClipBoard).ThreadOfDataClass(mForm.mArrangementSettingProcPropertySet.CreateThread(vReplaceKeyOnMemory))
 				' Only the setting's own entry gets a unique display text. Proc entries keep their
 				' names because they now sit under a new key.
 				If vReplaceKeyOnClipBoard = "\" & vSettingName & "\" Then
@@ -836,11 +836,11 @@ Public Class AppTreeAndPanelSetting
 					vText = mForm.mArrangementSettingProcPropertySet.Thread(vReplaceKeyOnMemory).DataValue("Text")
 				End If
 			Next
-			For Each vReplaceKey In vSettingCopyClipbord.Thread(vKey).Thread("DetailSet").Keys
+			For Each vReplaceKey In vSettingCopyClipboard.Thread(vKey).Thread("DetailSet").Keys
 				vReplaceKey = vReplaceKey.Replace("\\", "\")
 				Dim vReplaceKeyOnClipBoard As String = "\" & vSettingName & CommonLibClass.GetStringWithRegEx(vReplaceKey, "\\[^\\]+(.+)", RegexOptions.None)
 				Dim vReplaceKeyOnMemory As String = "\" & vNewSettingName & CommonLibClass.GetStringWithRegEx(vReplaceKey, "\\[^\\]+(.+)", RegexOptions.None)
-				vSettingCopyClipbord.Thread(vKey).Thread("DetailSet").Thread(vReplaceKeyOnClipBoard).ThreadOfDataClass(mForm.mArrangementSettingDetailSet.CreateThread(vReplaceKeyOnMemory))
+				vSettingCopyClipboard.Thread(vKey).Thread("DetailSet").Thread(vReplaceKeyOnClipBoard).ThreadOfDataClass(mForm.mArrangementSettingDetailSet.CreateThread(vReplaceKeyOnMemory))
 			Next
 
 			mMsg.MessageOut("設定(" & vText & ")を貼り付けました。", "正常", "")

@@ -36,7 +36,7 @@ Public Class AppTreeAndPanelSetting2
             If mContextMenu Is Nothing Or (mContextMenu IsNot Nothing AndAlso mContextMenu.IsShowing = False) Then
                 '詳細設定情報
                 '右クリックメニューの作成
-                CreateContextMenuOfSttingList(mTvSettingList.SelectedNode)
+                CreateContextMenuOfSettingList(mTvSettingList.SelectedNode)
                 '右クリックメニューの設定
                 If Not mContextMenu Is Nothing Then
                     mTvSettingList.ContextMenuStrip = mContextMenu.ContextMenuStrip
@@ -60,7 +60,7 @@ Public Class AppTreeAndPanelSetting2
             If e.Button = Windows.Forms.MouseButtons.Right Then
                 '詳細設定情報
                 '右クリックメニューの作成
-                CreateContextMenuOfSttingList(mTvSettingList.SelectedNode)
+                CreateContextMenuOfSettingList(mTvSettingList.SelectedNode)
                 '右クリックメニューの設定
                 If Not mContextMenu Is Nothing Then
                     mTvSettingList.ContextMenuStrip = mContextMenu.ContextMenuStrip
@@ -77,7 +77,7 @@ Public Class AppTreeAndPanelSetting2
     ''' Returns False for the home node and the four list containers; BeforeLabelEdit cancels
     ''' editing on False.
     ''' </summary>
-    Private Function DoNotEditName(aName As String) As String
+    Private Function CanEditName(aName As String) As Boolean
         Select Case aName
             Case "HomeType", "MailServerListType", "SequentialNumberListType", "DatabaseListType", "BatchListType"
                 Return False
@@ -89,7 +89,7 @@ Public Class AppTreeAndPanelSetting2
     Private Sub TvSettingList_BeforeLabelEdit(sender As Object, e As NodeLabelEditEventArgs) Handles mTvSettingList.BeforeLabelEdit
         Try
             Dim tv As TreeView = CType(sender, TreeView)
-            If DoNotEditName(tv.SelectedNode.Tag) = False Then
+            If CanEditName(tv.SelectedNode.Tag) = False Then
                 e.CancelEdit = True
             End If
             ' The context menu is removed while a label is being edited and put back in
@@ -100,7 +100,7 @@ Public Class AppTreeAndPanelSetting2
         End Try
     End Sub
 
-    Private Sub TreeView1_AfterLabelEdit(sender As Object, e As NodeLabelEditEventArgs) Handles mTvSettingList.AfterLabelEdit
+    Private Sub TvSettingList_AfterLabelEdit(sender As Object, e As NodeLabelEditEventArgs) Handles mTvSettingList.AfterLabelEdit
         Try
             ' Label is Nothing when the edit was cancelled, so there is nothing to check.
             If Not e.Label Is Nothing Then
@@ -147,7 +147,7 @@ Public Class AppTreeAndPanelSetting2
     End Sub
 
     'メニュー表示
-    Private Sub CreateContextMenuOfSttingList(ByVal aNode As TreeNode)
+    Private Sub CreateContextMenuOfSettingList(ByVal aNode As TreeNode)
         Dim Callback As New BaseContextMenuClass.dClick(AddressOf ContextMenuOfSettingList_Click)
         mContextMenu = New AppMenuClass(mForm, aNode, mForm.ImageList1)
 
@@ -426,7 +426,7 @@ Public Class AppTreeAndPanelSetting2
             .SwapData(aNode1.Name, aNode2.Name)
         End With
         ' The menu is rebuilt for the moved node at its new position.
-        CreateContextMenuOfSttingList(aNode1)
+        CreateContextMenuOfSettingList(aNode1)
         If Not mContextMenu Is Nothing Then
             mForm.tvSettingList2.ContextMenuStrip = mContextMenu.ContextMenuStrip
         End If
@@ -640,8 +640,8 @@ Public Class AppTreeAndPanelSetting2
         Return aSaveLoad.GetSaveString(aData, "priroRoArrangement2Setting")
     End Function
 
-    Private Sub ChangeProcNameInAllNode(aTrgetNode As TreeNode)
-        For Each aNode As TreeNode In aTrgetNode.Nodes
+    Private Sub ChangeProcNameInAllNode(aTargetNode As TreeNode)
+        For Each aNode As TreeNode In aTargetNode.Nodes
             Dim aText As String = CommonLibClass.GetStringWithRegEx(aNode.Text, "^([^0-9]+)", System.Text.RegularExpressions.RegexOptions.None)
             With mTreeCtrlOfSettingList
                 aNode.Text = .GetUniqueTextOfNoInAllNode(.GetNode(mContextMenu.TreeNode, "BatchType").Nodes, aText, False, "", aNode)

@@ -19,7 +19,7 @@ Public Class FormMain
     Public mArrangementSettingDetailSet As BelvoRo.VB.DataClass
     Public mCurrentGlobalDataLocalSetting As BelvoRo.VB.TreeDBClass
     Public mArrangement2Setting As BelvoRo.VB.TreeDBClass
-    Public mArrangement2SchduleSetting As BelvoRo.VB.TreeDBClass
+    Public mArrangement2ScheduleSetting As BelvoRo.VB.TreeDBClass
 
     Public ReadOnly Property TabPageManager() As TabPageManagerClass
         Get
@@ -436,7 +436,7 @@ Public Class FormMain
             .SaveTreeViewExpanded(tvIniFileList.Nodes, vbTab)
             gConfigInfo.Commit()
             gConfigInfo.CloseTemporarily()
-            .SaveSeletedNode(vbTab)
+            .SaveSelectedNode(vbTab)
         End With
     End Sub
 

@@ -92,7 +92,7 @@ Namespace BelvoRo.VB
                     CType(mContextMenuStrip.Items(i), ToolStripMenuItem).Image = Nothing
                     ' Removing a handler that was never added does nothing. This covers the
                     ' text-box items, which never get the shared handler.
-                    RemoveHandler CType(mContextMenuStrip.Items(i), ToolStripMenuItem).Click, AddressOf mCustom01_Click
+                    RemoveHandler CType(mContextMenuStrip.Items(i), ToolStripMenuItem).Click, AddressOf mItem_Click
                     CType(mContextMenuStrip.Items(i), ToolStripMenuItem).Dispose()
                 ElseIf TypeOf mContextMenuStrip.Items(i) Is ToolStripSeparator Then
                     CType(mContextMenuStrip.Items(i), ToolStripSeparator).Dispose()
@@ -185,7 +185,7 @@ Namespace BelvoRo.VB
             End With
             mClick(mItem) = vClick
             ' Every item gets the same dispatcher, which forwards to the item's own delegate.
-            AddHandler mItem.Click, AddressOf mCustom01_Click
+            AddHandler mItem.Click, AddressOf mItem_Click
             Return mItem
         End Function
 
@@ -205,7 +205,7 @@ Namespace BelvoRo.VB
             Return vItem
         End Function
 
-        Private Sub mCustom01_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Private Sub mItem_Click(ByVal sender As Object, ByVal e As EventArgs)
             ' The item's delegate is always stored before this handler is attached, but it is
             ' Nothing if the caller passed Nothing.
             mClick(CType(sender, ToolStripItem)).Invoke(sender, e)

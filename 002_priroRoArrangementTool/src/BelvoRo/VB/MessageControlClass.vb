@@ -8,9 +8,9 @@ Namespace BelvoRo.VB
 Public Class MessageControlClass
     ''' <summary>
     ''' Raised once for each registered entry that MessageOut reaches, whatever the entry's type.
-    ''' vContorlName receives the entry's Name.
+    ''' vControlName receives the entry's Name.
     ''' </summary>
-    Event eMessageOut(ByVal vName As String, ByVal vContorlName As String, ByVal vMessage As String)
+    Event eMessageOut(ByVal vName As String, ByVal vControlName As String, ByVal vMessage As String)
 
     ''' <summary>
     ''' Each delegate's parameters must match its target Sub for Invoke. SetValue reuses the SetMax

@@ -71,7 +71,7 @@ Public Class TreeViewSaveLoadForTreeDBClass
     Public Sub Save(ByVal vNode As TreeNode)
         Dim vTarget As TreeDBClass = If(vNode Is Nothing, mTreeData, mTreeData.ThreadOfPath(GetPathOfNames(vNode)))
         SaveNodes(If(vNode Is Nothing, mTreeView.Nodes, vNode.Nodes), vTarget)
-        If vNode Is Nothing AndAlso mTreeView.SelectedNode IsNot Nothing Then SaveSeletedNode("\")
+        If vNode Is Nothing AndAlso mTreeView.SelectedNode IsNot Nothing Then SaveSelectedNode("\")
     End Sub
 
     Private Sub SaveNodes(ByVal vNodes As TreeNodeCollection, ByVal vTarget As TreeDBClass)
@@ -114,7 +114,7 @@ Public Class TreeViewSaveLoadForTreeDBClass
         Next
     End Sub
 
-    Public Sub SaveSeletedNode(ByVal vSeparator As String)
+    Public Sub SaveSelectedNode(ByVal vSeparator As String)
         If mTreeView.SelectedNode IsNot Nothing Then Store.AddData(GetPathOfTexts(mTreeView.SelectedNode, vSeparator), SELECTED_NODE)
     End Sub
 
