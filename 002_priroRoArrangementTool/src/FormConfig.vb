@@ -43,19 +43,17 @@ Public Class FormConfig
     End Sub
 
     Private Sub InitializeBackupFolder()
-        Dim mInfo = New IniFilePathClass With {
+        Dim vInfo = New IniFilePathClass With {
             .CompanyName = "BelvoRo",
             .ApplicationName = "priroRoArrangement",
             .IniFileName = "priroRoArrangement.ini"
         }
-        Dim mBackupFolder As String = Path.GetDirectoryName(mInfo.GetUserAppDataIniFilePath()) & "\BackupIni"
-        txtBackupFolder.Text = mBackupFolder
+        txtBackupFolder.Text = Path.GetDirectoryName(vInfo.GetUserAppDataIniFilePath()) & "\BackupIni"
 
-        mInfo.CompanyName = "BelvoRo"
-        mInfo.ApplicationName = "priroRoArrangement2"
-        mInfo.IniFileName = "priroRoArrangement2.db"
-        Dim mBackupFolderV2 As String = Path.GetDirectoryName(mInfo.GetUserAppDataIniFilePath()) & "\BackupDb"
-        txtBackupFolderV2.Text = mBackupFolderV2
+        vInfo.CompanyName = "BelvoRo"
+        vInfo.ApplicationName = "priroRoArrangement2"
+        vInfo.IniFileName = "priroRoArrangement2.db"
+        txtBackupFolderV2.Text = Path.GetDirectoryName(vInfo.GetUserAppDataIniFilePath()) & "\BackupDb"
     End Sub
 
     Private Sub FormConfig_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
@@ -113,19 +111,19 @@ Public Class FormConfig
     End Sub
 
     Private Sub LoadFormSetting()
-        Dim msCtrl As New CtrlSaveLoadForTreeDBClass(Me)
+        Dim vCtrl As New CtrlSaveLoadForTreeDBClass(Me)
 
         ' Name is set before use so LoadFormSetting and SaveFormSetting read and write the same
         ' "ConfigForm" key.
         Name = NameOf(FormConfig)
-        msCtrl.Group("ConfigForm").AddControlName(Name)
-        msCtrl.Load(gConfigInfo, "ConfigForm", Controls)
+        vCtrl.Group("ConfigForm").AddControlName(Name)
+        vCtrl.Load(gConfigInfo, "ConfigForm", Controls)
     End Sub
 
     Private Sub SaveFormSetting()
-        Dim msCtrl As New CtrlSaveLoadForTreeDBClass(Me)
-        msCtrl.Group("ConfigForm").AddControlName(Name)
-        msCtrl.Save(gConfigInfo, "ConfigForm", Controls)
+        Dim vCtrl As New CtrlSaveLoadForTreeDBClass(Me)
+        vCtrl.Group("ConfigForm").AddControlName(Name)
+        vCtrl.Save(gConfigInfo, "ConfigForm", Controls)
     End Sub
 
     Private Sub btnIniFileFolderRefFolderTo_Click(sender As Object, e As EventArgs) Handles btnIniFileFolderRefFolderTo.Click
@@ -136,24 +134,24 @@ Public Class FormConfig
         End Try
     End Sub
     Private Sub SelectFolder(aTextBox As TextBox)
-        Dim mDlg As New FolderBrowserDialog With {
+        Dim vDlg As New FolderBrowserDialog With {
             .Description = "フォルダを指定してください。",
             .RootFolder = Environment.SpecialFolder.Desktop,
             .ShowNewFolderButton = True
         }
 
-        If mDlg.ShowDialog(Me) = DialogResult.OK Then
+        If vDlg.ShowDialog(Me) = DialogResult.OK Then
             ' The check is by reference, and only this box accepts several folders. Each pick goes
             ' on a new CRLF line, as the label states.
             If aTextBox Is txtIniFileFolder Then
                 '設定ファイル保存フォルダの場合は複数指定可能
                 If aTextBox.Text = "" Then
-                    aTextBox.Text = mDlg.SelectedPath
+                    aTextBox.Text = vDlg.SelectedPath
                 Else
-                    aTextBox.Text = aTextBox.Text & vbCrLf & mDlg.SelectedPath
+                    aTextBox.Text = aTextBox.Text & vbCrLf & vDlg.SelectedPath
                 End If
             Else
-                aTextBox.Text = mDlg.SelectedPath
+                aTextBox.Text = vDlg.SelectedPath
             End If
         End If
     End Sub

@@ -115,36 +115,36 @@ Public Class LogClass
     Public Sub Write(ByVal vString As String)
 
         If mLogType = eLogType.Cyclic Then
-            Dim mFileStream As New FileStreamClass
+            Dim vFileStream As New FileStreamClass
 
             ' Up to 50 attempts, 100 ms apart (about 5 seconds), in case the file is busy. If all
             ' of them fail, execution falls through to the Throw.
             For i As Integer = 1 To 50
                 Try
-                    Dim mLine As Integer
+                    Dim vLine As Integer
 
                     If IO.File.Exists(mFileName) Then
-                        mFileStream.Read(mFileName)
+                        vFileStream.Read(mFileName)
 
-                        If mFileStream.Data.Count + 1 > mMaxLine Then
-                            mLine = mFileStream.Data.Count - mMaxLine + 2
+                        If vFileStream.Data.Count + 1 > mMaxLine Then
+                            vLine = vFileStream.Data.Count - mMaxLine + 2
                         Else
-                            mLine = 1
+                            vLine = 1
                         End If
                     Else
-                        mLine = 1
+                        vLine = 1
                     End If
 
-                    Dim mNewFileStream As New FileStreamClass
+                    Dim vNewFileStream As New FileStreamClass
 
-                    For j As Integer = mLine To mFileStream.Data.Count
-                        mNewFileStream.Data.Add(mFileStream.Data(j - 1))
+                    For j As Integer = vLine To vFileStream.Data.Count
+                        vNewFileStream.Data.Add(vFileStream.Data(j - 1))
                     Next
 
                     ' "ff" is hundredths of a second.
-                    mNewFileStream.Data.Add(Format(Now(), "yyyy/MM/dd HH:mm:ss ff") & vbTab & vString)
+                    vNewFileStream.Data.Add(Format(Now(), "yyyy/MM/dd HH:mm:ss ff") & vbTab & vString)
 
-                    mNewFileStream.Write(mFileName, False)
+                    vNewFileStream.Write(mFileName, False)
 
                     Exit Sub
                 Catch ex As Exception
@@ -177,9 +177,9 @@ Public Class LogClass
 
             'ファイルサイズが0バイトの場合、ファイル削除
             Try
-                Dim mFileInfo As New FileInfo(mRealFileName)
+                Dim vFileInfo As New FileInfo(mRealFileName)
                 ' An empty log is deleted, so a run that wrote nothing leaves no file behind.
-                If mFileInfo.Length = 0 Then
+                If vFileInfo.Length = 0 Then
                     File.Delete(mRealFileName)
                 End If
             Catch ex As Exception
@@ -189,22 +189,22 @@ Public Class LogClass
     End Sub
 
     Private Function GetDateFileName() As String
-        Dim mDate As String = ""
+        Dim vDate As String = ""
 
         Select Case mFileCycle
             Case eFileCycle.None
-                mDate = ""
+                vDate = ""
             Case eFileCycle.Day
-                mDate = Format(Today(), "yyyyMMdd")
+                vDate = Format(Today(), "yyyyMMdd")
             Case eFileCycle.Month
-                mDate = Format(Today(), "yyyyMM")
+                vDate = Format(Today(), "yyyyMM")
             Case eFileCycle.Year
-                mDate = Format(Today(), "yyyy")
+                vDate = Format(Today(), "yyyy")
         End Select
 
         ' Example: "dir\app.log" with Day gives "dir\app" + yyyyMMdd + ".log". With None it gives
         ' "dir\app.log".
-        Return Path.GetDirectoryName(mFileName) & "\" & Path.GetFileNameWithoutExtension(mFileName) & mDate & Path.GetExtension(mFileName)
+        Return Path.GetDirectoryName(mFileName) & "\" & Path.GetFileNameWithoutExtension(mFileName) & vDate & Path.GetExtension(mFileName)
     End Function
 
 End Class
