@@ -62,8 +62,8 @@ Public Class AppBaseTreeAndPanel
     ''' Drops one leading backslash, then counts segments: "\A\B" gives 2, and an empty path gives
     ''' 1.
     ''' </summary>
-    Protected Function GetLevel(aPath As String)
-        Return Text.RegularExpressions.Regex.Replace(aPath, "^\\", "").Split(CType("\", Char)).Length
+    Protected Function GetLevel(aPath As String) As Integer
+        Return Text.RegularExpressions.Regex.Replace(aPath, "^\\", "").Split("\"c).Length
     End Function
 
     Protected Function GetFolder(aPath As String) As String

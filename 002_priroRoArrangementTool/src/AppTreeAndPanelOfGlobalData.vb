@@ -722,7 +722,7 @@ Public Class AppTreeAndPanelOfGlobalData
 
         For Each vString As String In vSaveTree.Keys
             Dim vGlobalData As String
-            vGlobalData = CStr(GetUniqueNameOfGlobalDataItem(vSaveTree.Thread(vString).DataValue("Text")))
+            vGlobalData = GetUniqueNameOfGlobalDataItem(vSaveTree.Thread(vString).DataValue("Text"))
             vItem = New ListViewItem(vGlobalData)
             ' The item's Name must equal its text so that later ContainsKey checks and
             ' GetUniqueNameOfGlobalDataItem see this pasted item.
@@ -742,7 +742,7 @@ Public Class AppTreeAndPanelOfGlobalData
         End If
     End Sub
 
-    Private Function GetUniqueNameOfGlobalDataItem(ByVal aName As String)
+    Private Function GetUniqueNameOfGlobalDataItem(ByVal aName As String) As String
         Dim vName As String
         Dim vNo As Integer
         ' Example: if "Title2" is taken, the prefix is "Title" and the result is the first free
@@ -897,9 +897,6 @@ Public Class AppTreeAndPanelOfGlobalData
             ' The panel is saved to local settings first, because the database path is filled by
             ' copying that saved list thread.
             Call SaveGlobalDataPanel()
-            Dim vTree2 As DataSaveLoadForTreeDBClass
-            vTree2 = New DataSaveLoadForTreeDBClass
-            vTree2.GetSaveString(mForm.mCurrentGlobalDataLocalSetting.ThreadOfPath("\priroRoArrangement2\priroRoArrangement2db\priroRoArrangement2dbType\livGlobalDataList\"), "")
             ' The target thread is cleared before the copy, so names deleted from the list do not
             ' remain in the database.
             Call mForm.mArrangement2Setting.ThreadOfPath("\Home\HomeType\livGlobalDataList\").Clear()

@@ -667,7 +667,7 @@ Public Class AppTreeAndPanelOfIniFile
             vDb.AddData("Folder", "Tag")
             vDb.AddData("FolderClose16", "SelectedImageKey")
             vDb.AddData("FolderClose16", "StateImageKey")
-            vDb.AddData("Fase", "IsExpanded")
+            vDb.AddData("False", "IsExpanded")
 
         Else
             vDb.AddData("Node", "ThreadType")
@@ -1209,7 +1209,6 @@ Public Class AppTreeAndPanelOfIniFile
                 Dim vSave As New DataSaveLoadClass
 
                 Dim bResult As Boolean = True
-                vSave.GetSaveString(mForm.mArrangementSettingBasicSet, "")
                 If mCurrentIniFileTextOfBasicSet <> vSave.GetSaveString(mForm.mArrangementSettingBasicSet, "") Then bResult = False
                 If mCurrentIniFileTextOfProcSet <> vSave.GetSaveString(mForm.mArrangementSettingProcSet, "") Then bResult = False
                 If mCurrentIniFileTextOfProcPropertySet <> vSave.GetSaveString(mForm.mArrangementSettingProcPropertySet, "") Then bResult = False
@@ -1482,8 +1481,6 @@ Public Class AppTreeAndPanelOfIniFile
                 ' Writes a text dump beside the db: "x.db" becomes "x.txt", matched
                 ' case-insensitively at the end of the path.
                 Case "DbToText"
-                    Dim aVal As String
-                    aVal = GetPath(mTvIniFileList.SelectedNode)
                     Dim aDb As New TreeDBClass(GetPath(mTvIniFileList.SelectedNode), 256)
                     Dim vDbSave As New DataSaveLoadForTreeDBClass()
                     Dim strBuf As String = System.Text.RegularExpressions.Regex.Replace(GetPath(mTvIniFileList.SelectedNode), "db$", "txt", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
@@ -1652,7 +1649,7 @@ Public Class AppTreeAndPanelOfIniFile
     ''' Needs txtBackupFolderV2 to be configured and to exist. The zip also holds the schedule db
     ''' when one sits beside the main db.
     ''' </summary>
-    Private Sub BackupDbFile(ByVal aIniFilePath As Object)
+    Private Sub BackupDbFile(ByVal aIniFilePath As String)
         If gConfig.Exists("Setting") = False Then Exit Sub
         If gConfig.Thread("Setting").Exists("txtBackupFolderV2") = False Then
             mMsg.MessageOut("バックアップフォルダ(ver.2)が未設定のため、バックアップは行いません。", "警告", "")

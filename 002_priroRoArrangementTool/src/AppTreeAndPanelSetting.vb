@@ -293,13 +293,12 @@ Public Class AppTreeAndPanelSetting
 	''' be neighbours, as the siblings NodeMove passes are.
 	''' </summary>
 	Private Sub SwapData(aTargetThread As DataClass, aNode1 As TreeNode, aNode2 As TreeNode)
-		Dim vOnThread As DataClass = aTargetThread
 		Dim vChanged As Boolean = False
 		Dim vNode1Path = "\" & aNode1.Name & "\"
 		Dim vNode2Path = "\" & aNode2.Name & "\"
 		' The indexer result is read as the entry's position in the set.
-		Dim vNumber1 As Integer = vOnThread(vNode1Path)
-		Dim vNumber2 As Integer = vOnThread(vNode2Path)
+		Dim vNumber1 As Integer = aTargetThread(vNode1Path)
+		Dim vNumber2 As Integer = aTargetThread(vNode2Path)
 
 		'降順だったら入れ替え
 		If vNumber1 > vNumber2 Then
@@ -313,30 +312,30 @@ Public Class AppTreeAndPanelSetting
 
 		Dim vMovingNodes1 As New DataClass
 		' Each entry is cloned before RemoveData so its contents survive the removal.
-		vMovingNodes1.SetThread(vNode1Path, vOnThread.Thread(vNode1Path).Clone(False, Nothing))
-		vOnThread.RemoveData(vNode1Path)
+		vMovingNodes1.SetThread(vNode1Path, aTargetThread.Thread(vNode1Path).Clone(False, Nothing))
+		aTargetThread.RemoveData(vNode1Path)
 		' The proc list comes from mArrangementSettingProcSet, so an entry not listed there is
 		' neither moved nor removed here.
 		For Each vName In mForm.mArrangementSettingProcSet.Thread(aNode1.Name).Key
 			Dim vProcNodePath As String = vNode1Path & vName & "\"
-			vMovingNodes1.SetThread(vProcNodePath, vOnThread.Thread(vProcNodePath).Clone(False, Nothing))
-			vOnThread.RemoveData(vProcNodePath)
+			vMovingNodes1.SetThread(vProcNodePath, aTargetThread.Thread(vProcNodePath).Clone(False, Nothing))
+			aTargetThread.RemoveData(vProcNodePath)
 		Next
 
 		Dim vMovingNodes2 As New DataClass
-		vMovingNodes2.SetThread(vNode2Path, vOnThread.Thread(vNode2Path).Clone(False, Nothing))
-		vOnThread.RemoveData(vNode2Path)
+		vMovingNodes2.SetThread(vNode2Path, aTargetThread.Thread(vNode2Path).Clone(False, Nothing))
+		aTargetThread.RemoveData(vNode2Path)
 		For Each vName In mForm.mArrangementSettingProcSet.Thread(aNode2.Name).Key
 			Dim vProcNodePath As String = vNode2Path & vName & "\"
-			vMovingNodes2.SetThread(vProcNodePath, vOnThread.Thread(vProcNodePath).Clone(False, Nothing))
-			vOnThread.RemoveData(vProcNodePath)
+			vMovingNodes2.SetThread(vProcNodePath, aTargetThread.Thread(vProcNodePath).Clone(False, Nothing))
+			aTargetThread.RemoveData(vProcNodePath)
 		Next
 
 		If vChanged = False Then
 			Dim vCount As Integer = 0
 			For Each vName In vMovingNodes2.Key
-				vOnThread.InsertThread(vNumber1 + vCount, vName)
-				vOnThread.SetThread(vName, vMovingNodes2.Thread(vName).Clone(False, Nothing))
+				aTargetThread.InsertThread(vNumber1 + vCount, vName)
+				aTargetThread.SetThread(vName, vMovingNodes2.Thread(vName).Clone(False, Nothing))
 				vCount += 1
 			Next
 
@@ -347,15 +346,15 @@ Public Class AppTreeAndPanelSetting
 
 			Dim vCount2 As Integer = 0
 			For Each vName In vMovingNodes1.Key
-				vOnThread.InsertThread(vCount + vCount2, vName)
-				vOnThread.SetThread(vName, vMovingNodes1.Thread(vName).Clone(False, Nothing))
+				aTargetThread.InsertThread(vCount + vCount2, vName)
+				aTargetThread.SetThread(vName, vMovingNodes1.Thread(vName).Clone(False, Nothing))
 				vCount2 += 1
 			Next
 		Else
 			Dim vCount As Integer = 0
 			For Each vName In vMovingNodes1.Key
-				vOnThread.InsertThread(vNumber1 + vCount, vName)
-				vOnThread.SetThread(vName, vMovingNodes1.Thread(vName).Clone(False, Nothing))
+				aTargetThread.InsertThread(vNumber1 + vCount, vName)
+				aTargetThread.SetThread(vName, vMovingNodes1.Thread(vName).Clone(False, Nothing))
 				vCount += 1
 			Next
 
@@ -363,8 +362,8 @@ Public Class AppTreeAndPanelSetting
 
 			Dim vCount2 As Integer = 0
 			For Each vName In vMovingNodes2.Key
-				vOnThread.InsertThread(vCount + vCount2, vName)
-				vOnThread.SetThread(vName, vMovingNodes2.Thread(vName).Clone(False, Nothing))
+				aTargetThread.InsertThread(vCount + vCount2, vName)
+				aTargetThread.SetThread(vName, vMovingNodes2.Thread(vName).Clone(False, Nothing))
 				vCount2 += 1
 			Next
 		End If

@@ -106,13 +106,13 @@ Public Class AppTreeAndPanelSetting2
             If Not e.Label Is Nothing Then
                 If e.Node.Tag = "BatchType" Then
                     'バッチ名に重複があったら変更を許可しない
-                    If mTreeCtrlOfSettingList.ExistsUniqueTextInAllNode(mTreeCtrlOfSettingList.GetNode(e.Node, 1).Nodes, e.Label, "BatchType".ToString, e.Node) Then
+                    If mTreeCtrlOfSettingList.ExistsUniqueTextInAllNode(mTreeCtrlOfSettingList.GetNode(e.Node, 1).Nodes, e.Label, "BatchType", e.Node) Then
                         mMsg.MessageOut("既に使用されている名前です。", "エラー", "")
                         e.CancelEdit = True
                     End If
                 ElseIf e.Node.Tag = "FolderType" Then
                     'フォルダ名に重複があったら変更を許可しない
-                    If mTreeCtrlOfSettingList.ExistsUniqueText(e.Node.Parent.Nodes, e.Label, "FolderType".ToString, e.Node) Then
+                    If mTreeCtrlOfSettingList.ExistsUniqueText(e.Node.Parent.Nodes, e.Label, "FolderType", e.Node) Then
                         mMsg.MessageOut("既に使用されている名前です。", "エラー", "")
                         e.CancelEdit = True
                     End If

@@ -174,7 +174,6 @@ Public Class MessageControlClass
             ElseIf TypeOf .DataReference("Ref") Is LogClassMessage Then
                 ' The log output receives the registration name as its key.
                 CType(.DataReference("Ref"), LogClassMessage).Output(vMessage, vName)
-            ElseIf Not (.DataReference("Ref") Is Nothing) Then
             End If
 
             ' Raised after every entry, including entries whose type matched none of the branches
