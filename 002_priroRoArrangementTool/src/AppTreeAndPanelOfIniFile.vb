@@ -632,7 +632,7 @@ Public Class AppTreeAndPanelOfIniFile
         End If
         '''ファイルノードの作成
         With mFileSys
-            .FindOption = 34
+            .FindOption = FileSystemClass.eFindOption.Folder Or FileSystemClass.eFindOption.Attribute
             .WithOutFile = True
             .GetFilesWithEvents(mFolderPath, "*")
         End With

@@ -76,9 +76,7 @@ Public Class AppMenuClass
             AddMenu(pClick, .Items, "UpdateIniFile", "この設定を適用する(&U)", "UpdateIniFile", "", Keys.None, True)
             AddSeparator(Nothing, "")
             AddMenu(pClick, .Items, "Copy", "コピー(&C)", "CopyIniFile", "Copy16", Keys.Control Or Keys.C, True)
-            ' The Keys values combine bitwise. Back, Space, RButton and MButton give 8 + 32 + 2 +
-            ' 4 = 46, which is Keys.Delete, so the shortcut is Ctrl+Delete.
-            AddMenu(pClick, .Items, "Delete", "削除", "DeleteIniFile", "Delete16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Back Or Keys.Space, True)
+            AddMenu(pClick, .Items, "Delete", "削除", "DeleteIniFile", "Delete16", Keys.Control Or Keys.Delete, True)
         End With
     End Sub
 
@@ -94,7 +92,7 @@ Public Class AppMenuClass
             AddMenu(pClick, .Items, "DbToText", "この設定をテキストファイルに変換(&U)", "DbToText", "", Keys.None, True)
             AddSeparator(Nothing, "")
             AddMenu(pClick, .Items, "Copy", "コピー(&C)", "CopyDbFile", "Copy16", Keys.Control Or Keys.C, True)
-            AddMenu(pClick, .Items, "Delete", "削除", "DeleteDbFile", "Delete16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Back Or Keys.Space, True)
+            AddMenu(pClick, .Items, "Delete", "削除", "DeleteDbFile", "Delete16", Keys.Control Or Keys.Delete, True)
         End With
     End Sub
 
@@ -252,7 +250,7 @@ Public Class AppMenuClass
         With mContextMenuStrip
             ' F2 renames, matching the usual rename key in Windows tree views.
             AddMenu(pClick, .Items, "Rename", "名前を変更(&R)", "RenameBatch", "", Keys.F2, True)
-            AddMenu(pClick, .Items, "Delete", "削除", "DeleteBatch", "Delete16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Back Or Keys.Space, True)
+            AddMenu(pClick, .Items, "Delete", "削除", "DeleteBatch", "Delete16", Keys.Control Or Keys.Delete, True)
             AddSeparator(Nothing, "")
             ' Ctrl+Shift+A is kept apart from Ctrl+A, which checks all children on other menus.
             AddMenu(pClick, .Items, "NextAllCheck", "次のチェックまで全てチェック(&N)", "BatchNextAllCheck", "NextCheck16", Keys.Control Or Keys.Shift Or Keys.A, True)
@@ -263,21 +261,17 @@ Public Class AppMenuClass
             ' Up is disabled for the first sibling. It is still added, so the item order does not
             ' change.
             If (mTreeNode.Index = 0) Then
-                ' RButton, MButton and Space give 2 + 4 + 32 = 38, which is Keys.Up, so the
-                ' shortcut is Ctrl+Up.
-                AddMenu(pClick, .Items, "Up", "上へ", "UpBatch", "Up16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Space, True).Enabled = False
+                AddMenu(pClick, .Items, "Up", "上へ", "UpBatch", "Up16", Keys.Control Or Keys.Up, True).Enabled = False
             Else
-                AddMenu(pClick, .Items, "Up", "上へ", "UpBatch", "Up16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Space, True)
+                AddMenu(pClick, .Items, "Up", "上へ", "UpBatch", "Up16", Keys.Control Or Keys.Up, True)
             End If
             ' Index compares against Parent.Nodes, so this node must have a parent, and a root
             ' node cannot use this menu. With a single child, Count - 1 = 0 equals Index 0, so
             ' both Up and Down end up disabled.
             If (mTreeNode.Index = mTreeNode.Parent.Nodes.Count - 1) Then
-                ' Back and Space give 8 + 32 = 40, which is Keys.Down, so the shortcut is
-                ' Ctrl+Down.
-                AddMenu(pClick, .Items, "Down", "下へ", "DownBatch", "Down16", Keys.Control Or Keys.Back Or Keys.Space, True).Enabled = False
+                AddMenu(pClick, .Items, "Down", "下へ", "DownBatch", "Down16", Keys.Control Or Keys.Down, True).Enabled = False
             Else
-                AddMenu(pClick, .Items, "Down", "下へ", "DownBatch", "Down16", Keys.Control Or Keys.Back Or Keys.Space, True)
+                AddMenu(pClick, .Items, "Down", "下へ", "DownBatch", "Down16", Keys.Control Or Keys.Down, True)
             End If
         End With
     End Sub
@@ -297,7 +291,7 @@ Public Class AppMenuClass
                 AddSeparator(Nothing, "")
             End If
             AddMenu(pClick, .Items, "Rename", "名前を変更(&R)", "RenameBatch", "", Keys.F2, True)
-            AddMenu(pClick, .Items, "Delete", "削除", "DeleteBatch", "Delete16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Back Or Keys.Space, True)
+            AddMenu(pClick, .Items, "Delete", "削除", "DeleteBatch", "Delete16", Keys.Control Or Keys.Delete, True)
             AddSeparator(Nothing, "")
             AddMenu(pClick, .Items, "NextAllCheck", "次のチェックまで全てチェック(&N)", "BatchNextAllCheck", "NextCheck16", Keys.Control Or Keys.Shift Or Keys.A, True)
             AddMenu(pClick, .Items, "CopyBatch", "設定をコピー(&C)", "CopyBatch", "Copy16", Keys.Control Or Keys.C, True)
@@ -316,14 +310,14 @@ Public Class AppMenuClass
             AddMenu(pClick, .Items, "Collapse", "全て折りたたむ(&M)", "Collapse", "", Keys.Control Or Keys.L, True)
             AddSeparator(Nothing, "")
             If (mTreeNode.Index = 0) Then
-                AddMenu(pClick, .Items, "Up", "上へ", "UpBatch", "Up16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Space, True).Enabled = False
+                AddMenu(pClick, .Items, "Up", "上へ", "UpBatch", "Up16", Keys.Control Or Keys.Up, True).Enabled = False
             Else
-                AddMenu(pClick, .Items, "Up", "上へ", "UpBatch", "Up16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Space, True)
+                AddMenu(pClick, .Items, "Up", "上へ", "UpBatch", "Up16", Keys.Control Or Keys.Up, True)
             End If
             If (mTreeNode.Index = mTreeNode.Parent.Nodes.Count - 1) Then
-                AddMenu(pClick, .Items, "Down", "下へ", "DownBatch", "Down16", Keys.Control Or Keys.Back Or Keys.Space, True).Enabled = False
+                AddMenu(pClick, .Items, "Down", "下へ", "DownBatch", "Down16", Keys.Control Or Keys.Down, True).Enabled = False
             Else
-                AddMenu(pClick, .Items, "Down", "下へ", "DownBatch", "Down16", Keys.Control Or Keys.Back Or Keys.Space, True)
+                AddMenu(pClick, .Items, "Down", "下へ", "DownBatch", "Down16", Keys.Control Or Keys.Down, True)
             End If
         End With
     End Sub
@@ -337,7 +331,7 @@ Public Class AppMenuClass
             ' This is the one-argument overload, for folders inside the setting tree. It offers
             ' paste before, after and inside, and check operations over the contained settings.
             AddMenu(pClick, .Items, "Rename", "名前を変更(&R)", "RenameBatch", "", Keys.F2, True)
-            AddMenu(pClick, .Items, "Delete", "削除", "DeleteBatch", "Delete16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Back Or Keys.Space, True)
+            AddMenu(pClick, .Items, "Delete", "削除", "DeleteBatch", "Delete16", Keys.Control Or Keys.Delete, True)
             AddSeparator(Nothing, "")
             AddMenu(pClick, .Items, "NextAllCheck", "次のチェックまで全てチェック(&N)", "BatchNextAllCheck", "NextCheck16", Keys.Control Or Keys.Shift Or Keys.A, True)
             AddMenu(pClick, .Items, "CopyOnlyChecked", "チェックされている設定のみコピー(&T)", "CopyBatchOnlyChecked", "", Keys.Control Or Keys.Shift Or Keys.C, True)
@@ -355,14 +349,14 @@ Public Class AppMenuClass
             AddMenu(pClick, .Items, "Collapse", "全て折りたたむ(&M)", "Collapse", "", Keys.Control Or Keys.L, True)
             AddSeparator(Nothing, "")
             If (mTreeNode.Index = 0) Then
-                AddMenu(pClick, .Items, "Up", "上へ", "UpBatch", "Up16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Space, True).Enabled = False
+                AddMenu(pClick, .Items, "Up", "上へ", "UpBatch", "Up16", Keys.Control Or Keys.Up, True).Enabled = False
             Else
-                AddMenu(pClick, .Items, "Up", "上へ", "UpBatch", "Up16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Space, True)
+                AddMenu(pClick, .Items, "Up", "上へ", "UpBatch", "Up16", Keys.Control Or Keys.Up, True)
             End If
             If (mTreeNode.Index = mTreeNode.Parent.Nodes.Count - 1) Then
-                AddMenu(pClick, .Items, "Down", "下へ", "DownBatch", "Down16", Keys.Control Or Keys.Back Or Keys.Space, True).Enabled = False
+                AddMenu(pClick, .Items, "Down", "下へ", "DownBatch", "Down16", Keys.Control Or Keys.Down, True).Enabled = False
             Else
-                AddMenu(pClick, .Items, "Down", "下へ", "DownBatch", "Down16", Keys.Control Or Keys.Back Or Keys.Space, True)
+                AddMenu(pClick, .Items, "Down", "下へ", "DownBatch", "Down16", Keys.Control Or Keys.Down, True)
             End If
         End With
     End Sub
@@ -377,7 +371,7 @@ Public Class AppMenuClass
             ' and the setting menus use the "...Batch" keys. Picking the wrong builder sends the
             ' action to the wrong handler.
             AddMenu(pClick, .Items, "Rename", "名前を変更(&R)", "RenameProc", "", Keys.F2, True)
-            AddMenu(pClick, .Items, "Delete", "削除", "DeleteProc", "Delete16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Back Or Keys.Space, True)
+            AddMenu(pClick, .Items, "Delete", "削除", "DeleteProc", "Delete16", Keys.Control Or Keys.Delete, True)
             AddSeparator(Nothing, "")
             AddMenu(pClick, .Items, "NextAllCheck", "次のチェックまで全てチェック(&N)", "ProcNextAllCheck", "NextCheck16", Keys.Control Or Keys.Shift Or Keys.A, True)
             AddMenu(pClick, .Items, "Copy", "処理をコピー(&C)", "CopyProc", "Copy16", Keys.Control Or Keys.C, True)
@@ -386,14 +380,14 @@ Public Class AppMenuClass
             AddMenu(pClick, .Items, "Add", "直後に処理を貼り付け(&K)", "PasteProcAfter", "", Keys.None, True)
             AddSeparator(Nothing, "")
             If (mTreeNode.Index = 0) Then
-                AddMenu(pClick, .Items, "Up", "上へ", "UpProc", "Up16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Space, True).Enabled = False
+                AddMenu(pClick, .Items, "Up", "上へ", "UpProc", "Up16", Keys.Control Or Keys.Up, True).Enabled = False
             Else
-                AddMenu(pClick, .Items, "Up", "上へ", "UpProc", "Up16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Space, True)
+                AddMenu(pClick, .Items, "Up", "上へ", "UpProc", "Up16", Keys.Control Or Keys.Up, True)
             End If
             If (mTreeNode.Index = mTreeNode.Parent.Nodes.Count - 1) Then
-                AddMenu(pClick, .Items, "Down", "下へ", "DownProc", "Down16", Keys.Control Or Keys.Back Or Keys.Space, True).Enabled = False
+                AddMenu(pClick, .Items, "Down", "下へ", "DownProc", "Down16", Keys.Control Or Keys.Down, True).Enabled = False
             Else
-                AddMenu(pClick, .Items, "Down", "下へ", "DownProc", "Down16", Keys.Control Or Keys.Back Or Keys.Space, True)
+                AddMenu(pClick, .Items, "Down", "下へ", "DownProc", "Down16", Keys.Control Or Keys.Down, True)
             End If
         End With
     End Sub
@@ -406,7 +400,7 @@ Public Class AppMenuClass
         With mContextMenuStrip
             ' This item list is identical to AddCustomMenuOfProcNode.
             AddMenu(pClick, .Items, "Rename", "名前を変更(&R)", "RenameProc", "", Keys.F2, True)
-            AddMenu(pClick, .Items, "Delete", "削除", "DeleteProc", "Delete16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Back Or Keys.Space, True)
+            AddMenu(pClick, .Items, "Delete", "削除", "DeleteProc", "Delete16", Keys.Control Or Keys.Delete, True)
             AddSeparator(Nothing, "")
             AddMenu(pClick, .Items, "NextAllCheck", "次のチェックまで全てチェック(&N)", "ProcNextAllCheck", "NextCheck16", Keys.Control Or Keys.Shift Or Keys.A, True)
             AddMenu(pClick, .Items, "Copy", "処理をコピー(&C)", "CopyProc", "Copy16", Keys.Control Or Keys.C, True)
@@ -414,14 +408,14 @@ Public Class AppMenuClass
             AddMenu(pClick, .Items, "Add", "直後に処理を貼り付け(&K)", "PasteProcAfter", "", Keys.None, True)
             AddSeparator(Nothing, "")
             If (mTreeNode.Index = 0) Then
-                AddMenu(pClick, .Items, "Up", "上へ", "UpProc", "Up16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Space, True).Enabled = False
+                AddMenu(pClick, .Items, "Up", "上へ", "UpProc", "Up16", Keys.Control Or Keys.Up, True).Enabled = False
             Else
-                AddMenu(pClick, .Items, "Up", "上へ", "UpProc", "Up16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Space, True)
+                AddMenu(pClick, .Items, "Up", "上へ", "UpProc", "Up16", Keys.Control Or Keys.Up, True)
             End If
             If (mTreeNode.Index = mTreeNode.Parent.Nodes.Count - 1) Then
-                AddMenu(pClick, .Items, "Down", "下へ", "DownProc", "Down16", Keys.Control Or Keys.Back Or Keys.Space, True).Enabled = False
+                AddMenu(pClick, .Items, "Down", "下へ", "DownProc", "Down16", Keys.Control Or Keys.Down, True).Enabled = False
             Else
-                AddMenu(pClick, .Items, "Down", "下へ", "DownProc", "Down16", Keys.Control Or Keys.Back Or Keys.Space, True)
+                AddMenu(pClick, .Items, "Down", "下へ", "DownProc", "Down16", Keys.Control Or Keys.Down, True)
             End If
         End With
     End Sub
@@ -436,7 +430,7 @@ Public Class AppMenuClass
         ' aParentTag, the tag of the parent node.
         With mContextMenuStrip
             AddMenu(pClick, .Items, "Rename", "名前を変更(&R)", "RenameProc", "", Keys.F2, True)
-            AddMenu(pClick, .Items, "Delete", "削除", "DeleteProc", "Delete16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Back Or Keys.Space, True)
+            AddMenu(pClick, .Items, "Delete", "削除", "DeleteProc", "Delete16", Keys.Control Or Keys.Delete, True)
             AddSeparator(Nothing, "")
             AddMenu(pClick, .Items, "NextAllCheck", "次のチェックまで全てチェック(&N)", "BatchNextAllCheck", "NextCheck16", Keys.Control Or Keys.Shift Or Keys.A, True)
             AddMenu(pClick, .Items, "Copy", "処理をコピー(&C)", "CopyProc", "Copy16", Keys.Control Or Keys.C, True)
@@ -464,14 +458,14 @@ Public Class AppMenuClass
             AddSeparator(Nothing, "")
             ' The Up and Down checks need a parent here as well, as on the other node menus.
             If (mTreeNode.Index = 0) Then
-                AddMenu(pClick, .Items, "Up", "上へ", "UpProc", "Up16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Space, True).Enabled = False
+                AddMenu(pClick, .Items, "Up", "上へ", "UpProc", "Up16", Keys.Control Or Keys.Up, True).Enabled = False
             Else
-                AddMenu(pClick, .Items, "Up", "上へ", "UpProc", "Up16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Space, True)
+                AddMenu(pClick, .Items, "Up", "上へ", "UpProc", "Up16", Keys.Control Or Keys.Up, True)
             End If
             If (mTreeNode.Index = mTreeNode.Parent.Nodes.Count - 1) Then
-                AddMenu(pClick, .Items, "Down", "下へ", "DownProc", "Down16", Keys.Control Or Keys.Back Or Keys.Space, True).Enabled = False
+                AddMenu(pClick, .Items, "Down", "下へ", "DownProc", "Down16", Keys.Control Or Keys.Down, True).Enabled = False
             Else
-                AddMenu(pClick, .Items, "Down", "下へ", "DownProc", "Down16", Keys.Control Or Keys.Back Or Keys.Space, True)
+                AddMenu(pClick, .Items, "Down", "下へ", "DownProc", "Down16", Keys.Control Or Keys.Down, True)
             End If
         End With
     End Sub
@@ -485,7 +479,7 @@ Public Class AppMenuClass
         ' loop's processes.
         With mContextMenuStrip
             AddMenu(pClick, .Items, "Rename", "名前を変更(&R)", "RenameProc", "", Keys.F2, True)
-            AddMenu(pClick, .Items, "Delete", "削除", "DeleteProc", "Delete16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Back Or Keys.Space, True)
+            AddMenu(pClick, .Items, "Delete", "削除", "DeleteProc", "Delete16", Keys.Control Or Keys.Delete, True)
             AddSeparator(Nothing, "")
             AddMenu(pClick, .Items, "NextAllCheck", "次のチェックまで全てチェック(&N)", "ProcNextAllCheck", "NextCheck16", Keys.Control Or Keys.Shift Or Keys.A, True)
             AddMenu(pClick, .Items, "Copy", "処理をコピー(&C)", "CopyProc", "Copy16", Keys.Control Or Keys.C, True)
@@ -495,14 +489,14 @@ Public Class AppMenuClass
             AddMenu(pClick, .Items, "PasteProcInner", "中に処理を貼り付け(&I)", "PasteProcInner", "", Keys.None, True)
             AddSeparator(Nothing, "")
             If (mTreeNode.Index = 0) Then
-                AddMenu(pClick, .Items, "Up", "上へ", "UpProc", "Up16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Space, True).Enabled = False
+                AddMenu(pClick, .Items, "Up", "上へ", "UpProc", "Up16", Keys.Control Or Keys.Up, True).Enabled = False
             Else
-                AddMenu(pClick, .Items, "Up", "上へ", "UpProc", "Up16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Space, True)
+                AddMenu(pClick, .Items, "Up", "上へ", "UpProc", "Up16", Keys.Control Or Keys.Up, True)
             End If
             If (mTreeNode.Index = mTreeNode.Parent.Nodes.Count - 1) Then
-                AddMenu(pClick, .Items, "Down", "下へ", "DownProc", "Down16", Keys.Control Or Keys.Back Or Keys.Space, True).Enabled = False
+                AddMenu(pClick, .Items, "Down", "下へ", "DownProc", "Down16", Keys.Control Or Keys.Down, True).Enabled = False
             Else
-                AddMenu(pClick, .Items, "Down", "下へ", "DownProc", "Down16", Keys.Control Or Keys.Back Or Keys.Space, True)
+                AddMenu(pClick, .Items, "Down", "下へ", "DownProc", "Down16", Keys.Control Or Keys.Down, True)
             End If
         End With
     End Sub
@@ -516,7 +510,7 @@ Public Class AppMenuClass
         ' AddCustomMenuOfIfElseThenProcNode menus on the child nodes.
         With mContextMenuStrip
             AddMenu(pClick, .Items, "Rename", "名前を変更(&R)", "RenameProc", "", Keys.F2, True)
-            AddMenu(pClick, .Items, "Delete", "削除", "DeleteProc", "Delete16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Back Or Keys.Space, True)
+            AddMenu(pClick, .Items, "Delete", "削除", "DeleteProc", "Delete16", Keys.Control Or Keys.Delete, True)
             AddSeparator(Nothing, "")
             AddMenu(pClick, .Items, "NextAllCheck", "次のチェックまで全てチェック(&N)", "ProcNextAllCheck", "NextCheck16", Keys.Control Or Keys.Shift Or Keys.A, True)
             AddMenu(pClick, .Items, "Copy", "処理をコピー(&C)", "CopyProc", "Copy16", Keys.Control Or Keys.C, True)
@@ -524,14 +518,14 @@ Public Class AppMenuClass
             AddMenu(pClick, .Items, "Add", "直後に処理を貼り付け(&K)", "PasteProcAfter", "", Keys.None, True)
             AddSeparator(Nothing, "")
             If (mTreeNode.Index = 0) Then
-                AddMenu(pClick, .Items, "Up", "上へ", "UpProc", "Up16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Space, True).Enabled = False
+                AddMenu(pClick, .Items, "Up", "上へ", "UpProc", "Up16", Keys.Control Or Keys.Up, True).Enabled = False
             Else
-                AddMenu(pClick, .Items, "Up", "上へ", "UpProc", "Up16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Space, True)
+                AddMenu(pClick, .Items, "Up", "上へ", "UpProc", "Up16", Keys.Control Or Keys.Up, True)
             End If
             If (mTreeNode.Index = mTreeNode.Parent.Nodes.Count - 1) Then
-                AddMenu(pClick, .Items, "Down", "下へ", "DownProc", "Down16", Keys.Control Or Keys.Back Or Keys.Space, True).Enabled = False
+                AddMenu(pClick, .Items, "Down", "下へ", "DownProc", "Down16", Keys.Control Or Keys.Down, True).Enabled = False
             Else
-                AddMenu(pClick, .Items, "Down", "下へ", "DownProc", "Down16", Keys.Control Or Keys.Back Or Keys.Space, True)
+                AddMenu(pClick, .Items, "Down", "下へ", "DownProc", "Down16", Keys.Control Or Keys.Down, True)
             End If
         End With
     End Sub
@@ -546,7 +540,7 @@ Public Class AppMenuClass
         ' works even for a node without a parent.
         With mContextMenuStrip
             AddMenu(pClick, .Items, "Rename", "名前を変更(&R)", "RenameProc", "", Keys.F2, True)
-            AddMenu(pClick, .Items, "Delete", "削除", "DeleteProc", "Delete16", Keys.Control Or Keys.RButton Or Keys.MButton Or Keys.Back Or Keys.Space, True)
+            AddMenu(pClick, .Items, "Delete", "削除", "DeleteProc", "Delete16", Keys.Control Or Keys.Delete, True)
             AddSeparator(Nothing, "")
             AddMenu(pClick, .Items, "AllProcCheck", "全ての処理をチェック(&A)", "AllProcCheck", "Check16", Keys.Control Or Keys.A, True)
             AddMenu(pClick, .Items, "AllProcCheckOff", "全ての処理のチェックを外す(&U)", "AllProcCheckOff", "CheckOff16", Keys.Control Or Keys.U, True)
