@@ -31,6 +31,17 @@ Public Class ToolGlobalDataTests
         Application.DoEvents()
     End Sub
 
+    ''' <summary>
+    ''' Starts the window again on the ini that Open chose, with the global data tab in front.
+    ''' </summary>
+    Private Function Reopen() As FormMain
+        Dim vAgain As New FormMain
+        vAgain.Show()
+        vAgain.tvIniFileList.SelectedNode = TreeNodeAt(vAgain, mTop, "sub", "priroRoArrangement.ini")
+        ShowGlobalDataTab(vAgain)
+        Return vAgain
+    End Function
+
     Private Shared Function Rows(form As FormMain) As String()
         Return form.livGlobalDataList.Items.Cast(Of ListViewItem).Select(Function(i) i.Text & "|" & i.SubItems(1).Text & "|" & i.SubItems(2).Text).ToArray()
     End Function
@@ -173,12 +184,24 @@ Public Class ToolGlobalDataTests
             vForm.Close()
         End Using
 
-        Using vAgain As New FormMain
-            vAgain.Show()
-            vAgain.tvIniFileList.SelectedNode = TreeNodeAt(vAgain, mTop, "sub", "priroRoArrangement.ini")
-            ShowGlobalDataTab(vAgain)
+        Using vAgain As FormMain = Reopen()
             vAgain.tvGlobalData.SelectedNode = GlobalNode(vAgain, "LocalSetting", "新規データ1")
             Assert.Equal("部署|1行|経理部", Rows(vAgain).Last())
+            vAgain.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DeletingTheLastLocalCopyKeepsTheOthers()
+        Using vForm As FormMain = Open("sub", "priroRoArrangement.ini")
+            TreeMenu(vForm, GlobalNode(vForm, "priroRoArrangement", "priroRoArrangement.ini"), "CopyToReserveGlobalData")
+            TreeMenu(vForm, GlobalNode(vForm, "LocalSetting"), "NewReserveGlobalData")
+            TreeMenu(vForm, GlobalNode(vForm, "LocalSetting", "新規データ2"), "Delete")
+            Assert.Same(GlobalNode(vForm, "LocalSetting"), vForm.tvGlobalData.SelectedNode)
+            vForm.Close()
+        End Using
+        Using vAgain As FormMain = Reopen()
+            Assert.Equal({"新規データ1"}, Texts(GlobalNode(vAgain, "LocalSetting").Nodes))
             vAgain.Close()
         End Using
     End Sub

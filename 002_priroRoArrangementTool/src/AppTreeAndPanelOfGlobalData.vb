@@ -839,6 +839,7 @@ Public Class AppTreeAndPanelOfGlobalData
                 mContextMenuOfGlobalData.TreeNode.BeginEdit()
             Case "Delete"
                 Dim vKeyName As String
+                Dim vParent As TreeNode = mContextMenuOfGlobalData.TreeNode.Parent
                 vKeyName = mContextMenuOfGlobalData.TreeNode.Text
                 With mTreeCtrlOfGlobalData
                     ' The key path is taken from the node while it is still in the tree. The
@@ -847,6 +848,8 @@ Public Class AppTreeAndPanelOfGlobalData
                     Call .RemovePanel(mForm.mCurrentGlobalDataLocalSetting, .GetFullPathOfKey(mContextMenuOfGlobalData.TreeNode))
                     Call mContextMenuOfGlobalData.TreeNode.Remove()
                 End With
+                ' Mono selects no node after removing the selected last child; Windows selects its parent.
+                If mForm.tvGlobalData.SelectedNode Is Nothing Then mForm.tvGlobalData.SelectedNode = vParent
                 mMsg.MessageOut("グローバルデータ(LocalSetting)を削除しました。(" & vKeyName & ")", "正常", "")
 
             Case "UpData"
