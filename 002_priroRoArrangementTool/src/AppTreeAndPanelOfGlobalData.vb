@@ -848,7 +848,8 @@ Public Class AppTreeAndPanelOfGlobalData
                     Call .RemovePanel(mForm.mCurrentGlobalDataLocalSetting, .GetFullPathOfKey(mContextMenuOfGlobalData.TreeNode))
                     Call mContextMenuOfGlobalData.TreeNode.Remove()
                 End With
-                ' Mono selects no node after removing the selected last child; Windows selects its parent.
+                ' Mono selects no node after removing the selected last child; Windows selects its
+                ' parent.
                 If mForm.tvGlobalData.SelectedNode Is Nothing Then mForm.tvGlobalData.SelectedNode = vParent
                 mMsg.MessageOut("グローバルデータ(LocalSetting)を削除しました。(" & vKeyName & ")", "正常", "")
 
