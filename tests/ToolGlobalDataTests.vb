@@ -196,12 +196,18 @@ Public Class ToolGlobalDataTests
         Using vForm As FormMain = Open("sub", "priroRoArrangement.ini")
             TreeMenu(vForm, GlobalNode(vForm, "priroRoArrangement", "priroRoArrangement.ini"), "CopyToReserveGlobalData")
             TreeMenu(vForm, GlobalNode(vForm, "LocalSetting"), "NewReserveGlobalData")
-            TreeMenu(vForm, GlobalNode(vForm, "LocalSetting", "新規データ2"), "Delete")
+            ' The copy with rows, deleted while selected with a sibling after it, leaves none of
+            ' them to the next new copy, which takes its key again.
+            vForm.tvGlobalData.SelectedNode = GlobalNode(vForm, "LocalSetting", "新規データ1")
+            TreeMenu(vForm, GlobalNode(vForm, "LocalSetting", "新規データ1"), "Delete")
+            TreeMenu(vForm, GlobalNode(vForm, "LocalSetting"), "NewReserveGlobalData")
+            Assert.Empty(Rows(vForm))
+            TreeMenu(vForm, GlobalNode(vForm, "LocalSetting", "新規データ1"), "Delete")
             Assert.Same(GlobalNode(vForm, "LocalSetting"), vForm.tvGlobalData.SelectedNode)
             vForm.Close()
         End Using
         Using vAgain As FormMain = Reopen()
-            Assert.Equal({"新規データ1"}, Texts(GlobalNode(vAgain, "LocalSetting").Nodes))
+            Assert.Equal({"新規データ2"}, Texts(GlobalNode(vAgain, "LocalSetting").Nodes))
             vAgain.Close()
         End Using
     End Sub

@@ -842,11 +842,12 @@ Public Class AppTreeAndPanelOfGlobalData
                 Dim vParent As TreeNode = mContextMenuOfGlobalData.TreeNode.Parent
                 vKeyName = mContextMenuOfGlobalData.TreeNode.Text
                 With mTreeCtrlOfGlobalData
-                    ' The key path is taken from the node while it is still in the tree. The
-                    ' stored panel data is removed first, so the node is removed only after its
-                    ' path is read.
-                    Call .RemovePanel(mForm.mCurrentGlobalDataLocalSetting, .GetFullPathOfKey(mContextMenuOfGlobalData.TreeNode))
+                    ' The key path is taken from the node while it is still in the tree. The stored
+                    ' panel data is removed after the node, as removing the selected node can save
+                    ' its panel back under that path when another node is selected.
+                    Dim vPath As String = .GetFullPathOfKey(mContextMenuOfGlobalData.TreeNode)
                     Call mContextMenuOfGlobalData.TreeNode.Remove()
+                    Call .RemovePanel(mForm.mCurrentGlobalDataLocalSetting, vPath)
                 End With
                 ' Mono selects no node after removing the selected last child; Windows selects its
                 ' parent.
